@@ -7,13 +7,6 @@ Imports VB = Microsoft.VisualBasic
 Imports System.IO
 Partial Module Global_Renamed
 
-    ''' <summary>
-    ''' These values also serve as mission numbers 14 to 17.
-    ''' </summary>
-    Public Const HH_DISPLAY_TEXT_POPUP As Integer = 14
-    Public Const HH_HELP_CONTEXT As Integer = 15
-    Public Const HH_TP_HELP_CONTEXTMENU As Integer = 16
-    Public Const HH_TP_HELP_WM_HELP As Integer = 17
 
     ' New LM Descent part
 

@@ -11,8 +11,6 @@ Imports System.Threading
 
 Partial Module Global_Renamed
 	
-	Public Const BLACK As Integer = -16777216
-	Public Const ORANGE As Integer = -32768
 	
 	'Mesh Location w.r.t. LMDescent
 	

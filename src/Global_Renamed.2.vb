@@ -13,7 +13,6 @@ Partial Module Global_Renamed
     Public ScrnPrntBuf(50) As ScrnPrnt
     Public ScrnPrntBufSimple(50) As ScrnPrnt
     '-----
-    Public Const MoonRadius As Single = 3932483.0F 'in feet
     '-----
     Public Land(2) As TVLandscape
     Public FeatureDraw_LandingSites(6) As FeatureDraw

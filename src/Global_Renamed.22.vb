@@ -5,10 +5,6 @@ Imports MTV3D65
 Imports System.IO
 Partial Module Global_Renamed
 
-    Public Const HH_DISPLAY_TEXT_POPUP As Integer = 14 'Display string resource ID or text in a pop-up window.
-    Public Const HH_HELP_CONTEXT As Integer = 15 'Display mapped numeric value in dwData.
-    Public Const HH_TP_HELP_CONTEXTMENU As Integer = 16 'Text pop-up help, similar to WinHelp's HELP_CONTEXTMENU.
-    Public Const HH_TP_HELP_WM_HELP As Integer = 17 'Text pop-up help, similar to WinHelp's HELP_WM_HELP.
 
     Private n As Single
 

@@ -4,7 +4,6 @@ Imports MTV3D65
 Imports Microsoft.VisualBasic.Compatibility
 Imports UpgradeSupport.TVGlobals
 Partial Module Global_Renamed
-    Public Const HH_HELP_CONTEXT As Integer = 15
 
     Public Sub Draw_Score()
         Dim XMin, YMin, XMax, YMax As Single

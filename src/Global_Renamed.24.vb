@@ -5,7 +5,6 @@ Imports UpgradeSupport
 
 
 Partial Module Global_Renamed
-    Public Const MoonRadius As Single = 3932483.0F
     Sub Update_Scenario_Combo()
         Dim InFlightList As Boolean
         Dim tl3 As String

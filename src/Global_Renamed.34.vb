@@ -9,19 +9,9 @@ Partial Module Global_Renamed
 
 
 
-    ''' <summary>
-    ''' Packed ARGB colour held in a signed Integer: -16777216 is &amp;HFF000000, which is opaque
-    ''' black.
-    ''' </summary>
-    Public Const BLACK As Integer = -16777216
-
-    ''' <summary>
-    ''' -256 is &amp;HFFFFFF00, which is opaque yellow in the same packed ARGB form.
-    ''' </summary>
-    Public Const YELLOW As Integer = -256
 
 
-    Public Const HH_TP_HELP_WM_HELP As Integer = 17
+
     '******************************'
 
     ' **************************************************************** EagleLander Specific *****************************************************************************
@@ -30,7 +20,6 @@ Partial Module Global_Renamed
     '***These shadow variables do not need to be saved.  They are calculated during runtime.
 
     ' Helps to clear key presses for those that would not detect properly.  Virtual Key for Capital or Shift.
-    Public Const VK_CAPITAL As Integer = 20
     ' ******************************************* RCS
 
 

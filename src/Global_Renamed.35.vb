@@ -4,109 +4,31 @@ Option Explicit On
 Imports System.Runtime.InteropServices
 Imports Microsoft.VisualBasic.Compatibility
 
-Module Global_Renamed
+Partial Module Global_Renamed
 
 	'Particle System Abort Stage
-	Public Particles As MTV3D65.TVParticleSystem
-	Public PartEmmitNum As Integer
 
-	Public Math As MTV3D65.TVMathLibrary
-	Public SndSeparate As AudioClass
 
-	Public Const ORANGE As Integer = &HFFFF8000
-	Public AscentState As ShipState
-	Public DescentState As ShipState
-	Public CSMState As ShipState
-	Public FromSub As Boolean
-	Public HistoricLandingSpot As MTV3D65.TV_3DVECTOR
-	Public HardDockShock As Boolean
-	Public SoftDockLatch As Boolean
-	Public HardDockLatch As Boolean
-	Public StartLocationInterpolation As Boolean
-	Public LocationInterpolationTime As Single
-	Public EndingInterpolationTime As Single
-	Public GimbalLocked As Boolean
-	Public StarMultFact As Single
 
 	'**********************************************************************************
 	'Objects
-	Public Scene As MTV3D65.TVScene
-	Public MoonCrust As MTV3D65.TVMesh
-	Public CameraPivot As MTV3D65.TVMesh
-	Public Spot As MTV3D65.TVMesh
-	Public ArrowSpot As MTV3D65.TVMesh
 
 
 	'*****************
 	'LANDER VARIABLES
 	'*****************
-	Public Rocks() As MTV3D65.TVMesh
-	Public Boulders() As MTV3D65.TVMesh
-	Public AscentMode As Boolean
-	Public Const MoonRadius As Single = 3932483
-	Public MainPath As String
-	Public CenterOfMoon As MTV3D65.TV_3DVECTOR
-	Public Land() As MTV3D65.TVLandscape
-	Public Mission As String
 	'*******************
 	'CAMERA/PERFORMANCE VARIABLES
 	'*******************
-	Public VVFrustram As Single
-	Public RenderSurfaceVVfrustram As Single 'Global VV Field of Vision for going outside RendersurfaceVVfrustram
-	Public ShadowVolume As Single
 
-    Public AngVelRoll As AngVeloc
-	Public AngVelPitch As AngVeloc
-	Public AngVelYaw As AngVeloc
 
-	Public InternalAnglesRoll As Decimal
-	Public AngVelDescentRoll As Single
-	Public AngVelDescentPitch As Single
-	Public AngVelDescentYaw As Single
 
-	Public NumBoulders As Integer
-	Public Soundit As Boolean
-	Public Fuel As Single
-	Public KillEngine As Boolean
 
-    Public MatShipA, MatShipD As Integer
-	Public MatGoldFoil As Integer
-	Public MatRedFoil As Integer
-	Public MatRedFoilA As Integer
-	Public MatLegFoil As Integer
-	Public MatSilverFoil As Integer
-	Public MatCM As Integer
-	Public MatCMShiny As Integer
 
-    Public MatShipAO, MatShipDO As Integer
-    Public MatGoldFoilO As Integer
-    Public MatRedFoilO As Integer
-    Public MatRedFoilAO As Integer
-    Public MatLegFoilO As Integer
-    Public MatSilverFoilO As Integer
-    Public MatCMO As Integer
-    Public MatCMShinyO As Integer
 
-    Public sngWalk As Single
-    Public sngStrafe As Single
 
-	Public ReferenceLocation As MTV3D65.TV_3DVECTOR
-	Public FromVirtualPoint, VirtualC1, VirtualC2, VirtualC3, VirtualEVA As MTV3D65.TV_3DVECTOR
-	Public FromVirtualRotation, VirtualRotation1, VirtualRotation2, VirtualRotation3, VirtualRotationEVA As MTV3D65.TV_3DVECTOR
-	Public VirtualHelp1, VirtualRotationHelp1, VirtualHelp2, VirtualRotationHelp2 As MTV3D65.TV_3DVECTOR
-	Public Staged As Boolean
-	Public ScreenWidth As Single
-	Public ScreenHeight As Single
-	Public NumRocks As Integer
 
-	Public AscentFuel As Single
 
-	Public VirtualView1 As ViewType
-	Public VirtualView2 As ViewType
-	Public VirtualView3 As ViewType
-	Public VirtualViewHelp1 As ViewType
-	Public VirtualViewHelp2 As ViewType
-	Public EVAView1 As ViewType
 
 	'System Information
 	Private Structure OSVERSIONINFO

@@ -2,8 +2,6 @@ Imports MTV3D65
 Imports UpgradeSupport.TVGlobals
 
 Partial Module Global_Renamed
-    Public Const HH_DISPLAY_TEXT_POPUP As Integer = 14
-    Public Const HH_TP_HELP_CONTEXTMENU As Integer = 16
 
     ''new solar system model
     Sub Tracking_Orbital(ByRef OrbitalLine() As TV_3DVECTOR, ByRef MState() As MiniState, ByRef StartSeg As Integer, ByRef EndSeg As Integer, ByRef PeriodTime As Single)

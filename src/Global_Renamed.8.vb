@@ -2,8 +2,6 @@ Option Strict Off
 Option Explicit On
 Partial Module Global_Renamed
 
-	Public Const HH_DISPLAY_TEXT_POPUP As Integer = 14
-	Public Const HH_TP_HELP_CONTEXTMENU As Integer = 16
 
 
     '-----CALCULATE SIMULATION OF THE LANDER POWERED FLIGHT:-----

@@ -3,7 +3,6 @@ Option Explicit On
 Imports MTV3D65
 Partial Module Global_Renamed
 
-    Public Const MoonRadius As Single = 3932483.0F
 
     ''' <summary>
     ''' Predicts the powered path from StartState, writing one PoweredLineInitialP12 record per

@@ -115,10 +115,6 @@ Module Global_Renamed
     Public SndForwardName As String
 
     'CONTROL CENTER AND POSITION---------------------------------
-    Structure InstrumentPositions
-        Public X, Y, Z As Single
-        Public RotateX, RotateY, RotateZ As Single
-    End Structure
     ''' <summary>
     ''' InstrumentPositions is a structure, so reading FDAI into a local makes a copy. Moving the
     ''' copy leaves the stored position unchanged. Either assign the copy back or write through
@@ -162,28 +158,8 @@ Module Global_Renamed
     Public MaxMovement1 As Single
     Public MaxMovement2 As Single
 
-    ''' <summary>
-    ''' TotalTime and the split Hour, Minutes, Seconds and Hseconds are separate fields, and the
-    ''' structure does not tie them together. Code that writes one keeps the others in step itself.
-    ''' Dim inside a structure declares a Public field.
-    ''' </summary>
-    Public Structure TimeBreak
-        Dim TotalTime As Single
-        Dim Hour As Integer
-        Dim Minutes As Integer
-        Dim Seconds As Integer
-        Dim Hseconds As Integer
-    End Structure
     Public Restart_the_Session As Boolean
 
-    ''' <summary>
-    ''' Double keeps about 15 to 16 significant digits, against about 7 for Single. Small latitude
-    ''' and longitude changes survive here that a Single field would round away.
-    ''' </summary>
-    Structure LocationDouble
-        Dim Lat As Double
-        Dim Lon As Double
-    End Structure
 
     Public MissionTime As TimeBreak
     Public EventTime As TimeBreak
@@ -395,14 +371,6 @@ Module Global_Renamed
     ''' Writes the cursor position into lpPoint in screen coordinates, not client coordinates.
     ''' </summary>
     Declare Function GetCursorPos Lib "user32" (ByRef lpPoint As POINTAPI) As Integer
-    ''' <summary>
-    ''' Two 32-bit fields in x, y order mirror the native POINT layout that the APIs read and write.
-    ''' Reordering or widening them breaks the marshalled call.
-    ''' </summary>
-    Public Structure POINTAPI
-        Dim x As Integer
-        Dim y As Integer
-    End Structure
 
     ''' <summary>
     ''' The A aliases are the ANSI entry points. A Declare without Unicode or Auto marshals String
@@ -438,17 +406,6 @@ Module Global_Renamed
     ''' </summary>
     Private Declare Function GetVersionEx Lib "KERNEL32" Alias "GetVersionExA" (ByRef lpVersionInformation As OSVERSIONINFO) As Integer
 
-    ''' <summary>
-    ''' Field order follows the native structure the API fills, so these fields cannot be reordered.
-    ''' </summary>
-    Public Structure OSVERSIONINFO
-        Dim dwOSVersionInfoSize As Integer
-        Dim dwMajorVersion As Integer
-        Dim dwMinorVersion As Integer
-        Dim dwBuildNumber As Integer
-        Dim dwPlatformId As Integer
-        Dim szCSDVersion As String ' Maintenance string for PSS usage '
-    End Structure
 
     ''' <summary>
     ''' Virtual-key codes, accepted by GetKeyState and keybd_event.
@@ -978,22 +935,12 @@ Module Global_Renamed
 #Region "CALL STRUCTURES-------------------------------------"
 
     Public AltitudeCall() As AltitudeCallType
-    Structure AltitudeCallType
-        Dim CallMade As Boolean
-        Dim Altitude As Integer
-    End Structure
 
     Public DescentCall() As DescentCallType
     Public LPDCall() As DescentCallType
     Public FuelCall() As DescentCallType
     Public TimeCall() As DescentCallType
 
-    Structure DescentCallType
-        Dim CallMade As Boolean   'Did we make the call time array for this
-        Dim Time As Integer       'Time to call at
-        Dim CallWav As String     'File name of wav to play
-        Dim CallString As String  'Reconstructed string to indicate time
-    End Structure
 
     Public NumAltitudeCalls As Integer
     Public NumDescentCalls As Integer
@@ -1024,15 +971,6 @@ Module Global_Renamed
     ''' as it was.
     ''' </summary>
     Public RCSDAPStatus As RCSDAPState
-    Structure RCSDAPState
-        Public RCSDAPActive As Boolean
-        Public PitchPositive As DAPState
-        Public PitchNegative As DAPState
-        Public YawPositive As DAPState
-        Public YawNegative As DAPState
-        Public RollPositive As DAPState
-        Public RollNegative As DAPState
-    End Structure
     ''' <summary>
     ''' RCSDAPState holds six independent copies of this structure, one per axis direction, so a
     ''' change to one direction does not reach the others.
@@ -1341,17 +1279,7 @@ Module Global_Renamed
     Public ControlPosYaw As Single      ' -1 to 1
     Public ControlPosThrottle As Single 'From 0 to 1
     Public AngleXYZ As Angle3DDouble
-    Structure Angle3DDouble
-        Dim x As Decimal
-        Dim y As Decimal
-        Dim z As Decimal
-    End Structure
     Public PRY As PRYDouble
-    Structure PRYDouble
-        Dim Pitch As Decimal
-        Dim Roll As Decimal
-        Dim Yaw As Decimal
-    End Structure
 
     Public ShipLocation As MTV3D65.TV_3DVECTOR
     Public CMLocation As MTV3D65.TV_3DVECTOR
@@ -1451,23 +1379,7 @@ Module Global_Renamed
     Public NumPointsperCellRocks As Integer
     Public UserRock1DCount As Integer
 
-    Structure RockType
-        Public Xloc As Single
-        Public Zloc As Single
-        Public XsizeFt As Single
-        Public ZsizeFt As Single
-        Public ColorNum As Integer
-    End Structure
 
-    Structure UserRockType
-        Public Xloc As Single
-        Public Zloc As Single
-        Public Yhit As Single
-        Public XsizeFt As Single
-        Public ZsizeFt As Single
-        Public ColorNum As Integer
-        Public MeshList As Integer
-    End Structure
 
     ''' <summary>
     ''' This array has two dimensions. ReDim Preserve can change only the last dimension, so growing
@@ -1547,39 +1459,7 @@ Module Global_Renamed
     ''' </summary>
     Public VirtualView, SpotView, CockpitView, GroundView, EVAView, EVAStarted As Boolean
 
-    ''' <summary>
-    ''' ViewType is a structure, so CurrentView = CockpitView1 copies all six flags. A later change
-    ''' to either one does not show in the other.
-    ''' </summary>
-    Structure ViewType
-        Public LMPressed, BackPressed, CDRPressed, MainSavePressed, PilotPressed, PilotBackPressed As Boolean
-    End Structure
 
-    Structure AngVeloc
-        Public Aa, Vel As Decimal
-    End Structure
-    Structure ShipOrbitalStartParams
-        Dim EarthAngleStart As vhangle
-        Dim EarthVelocityMult As Integer
-        Dim LunarVelocityStart As MTV3D65.TV_3DVECTOR
-    End Structure
-    Structure vhangle
-        Public alpha As Single
-        Public beta As Single
-        Public gamma As Single
-    End Structure
-    ''' <summary>
-    ''' Left, Right, Top, Bottom, Wid and Ht are separate fields. Nothing in the structure derives
-    ''' Wid or Ht from the edges.
-    ''' </summary>
-    Structure FormSizes
-        Dim Left As Integer
-        Dim Right As Integer
-        Dim Top As Integer
-        Dim Bottom As Integer
-        Dim Wid As Integer
-        Dim Ht As Integer
-    End Structure
     Public AngVelRoll, AngVelPitch, AngVelYaw As AngVeloc
     Public InternalAnglesPitch, InternalAnglesRoll, InternalAnglesYaw As Decimal
     Public CMAngVelRoll, CMAngVelPitch, CMAngVelYaw As AngVeloc

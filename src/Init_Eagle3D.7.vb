@@ -3,7 +3,7 @@ Option Explicit On
 Imports Microsoft.DirectX.DirectInput
 Imports VB = Microsoft.VisualBasic
 Imports mtvAudioVideoPlayback = Microsoft.DirectX.AudioVideoPlayback
-Module Init_Eagle3D
+Partial Module Init_Eagle3D
 
     ''' <summary>
     ''' Loads the mission's .sit file into module-level settings, then loads the landscape entries

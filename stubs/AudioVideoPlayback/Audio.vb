@@ -1,0 +1,4 @@
+Namespace Global.Microsoft.DirectX.AudioVideoPlayback
+    Public Class Audio
+    End Class
+End Namespace

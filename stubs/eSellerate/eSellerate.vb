@@ -1,0 +1,4 @@
+Namespace Global.ESELLERATECONTROL365Lib
+    Public Class eSellerClass
+    End Class
+End Namespace
