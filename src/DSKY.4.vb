@@ -475,11 +475,11 @@ Partial Module DSKY
 		
 		Ullage4jet = False
 		
-		TranslateUllage(2).active = True
-		TranslateUllage(10).active = True
+		TranslateUllage(2).A = True
+		TranslateUllage(10).A = True
 		
-		TranslateUllage(6).active = False
-		TranslateUllage(14).active = False
+		TranslateUllage(6).A = False
+		TranslateUllage(14).A = False
 
 		' Everything above this line runs even when P63 is already in progress: the console
 		' texture, start button, counters and ullage jets are reset every time. With P63Progress

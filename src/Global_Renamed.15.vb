@@ -220,7 +220,7 @@ Partial Module Global_Renamed
         End If
 
         'Set joysticks
-        Initialize_Joysticks()
+        Init_Joysticks()
         Get_Joystick_or_Keyboard_Ini()
         Init_Eagle3D.Init_Sounds()
 

@@ -324,7 +324,7 @@ ErrorReport:
 
         InputEngine = New TVInputEngine
         InputEngine.Initialize(True, True)
-        VB.Application.DoEvents()
+        Application.DoEvents()
 
         DebugFile(AstrInitializingMathLibrary, False, 0)
         Math = New TVMathLibrary
@@ -355,7 +355,7 @@ ErrorReport:
        
         Screen2DText = New TVScreen2DText
         
-        VB.Application.DoEvents()
+        Application.DoEvents()
 
         DebugFile(AstrCreatingCamera, False, 0)
       

@@ -208,7 +208,7 @@ Partial Module Global_Renamed
                 Next i
 				
 				' With no joystick found, detection is retried on every pass of the loop.
-				Initialize_Joysticks()
+				Init_Joysticks()
 				System.Windows.Forms.Application.DoEvents()
 				
 			End If

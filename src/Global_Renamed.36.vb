@@ -1,0 +1,94 @@
+Option Strict Off
+Option Explicit On
+Imports MTV3D65
+Partial Module Global_Renamed
+    ' Positions read from SwitchOn. PGNS: 0 off, 1 attitude hold, 2 auto. Roll, pitch and yaw
+    ' mode: 0 off, 1 pulse, 2 continuous.
+    Public Const ATT_HOLD As Integer = 0
+    Public Const CONTROLLER As Integer = 1
+    Public Const AUTO As Integer = 2
+
+    ' Values of AngVeloc.AxisName.
+    Public Enum AngAxis
+        PitchA = 0
+        RollA = 1
+        YawA = 2
+    End Enum
+
+    Public Const PiOver180 As Double = System.Math.PI / 180
+    Public Const deg2rad As Double = System.Math.PI / 180
+    Public Const PI2 As Double = 2 * System.Math.PI
+    Public Const CR As String = vbCrLf
+
+    ' Capture speed and braking rate fixed at soft latch; DockLatchShift 0 means not yet captured.
+    Public DockLatchShift As Single
+    Public DockLatchDecel As Single
+
+    ' Key codes are DirectInput scan codes.
+    Public Const KEY_O_S As Integer = 24
+    Public Const KEY_M_S As Integer = 50
+    Public Const KEY_LSHIFT As Integer = 42
+    Public Const KEY_RSHIFT As Integer = 54
+
+    Public Enum TVKEYBOARD
+        KEY_LALT = 56
+        KEY_RALT = 184
+    End Enum
+
+    ' True for the keys of the numeric keypad (NumLock itself excluded).
+    Public Function Check_Numpad_Key(ByVal Key As Integer) As Boolean
+        Select Case Key
+            Case 55, 71 To 83, 156, 181
+                Return True
+        End Select
+        Return False
+    End Function
+
+    Public Function VSubtract(ByVal A As TV_3DVECTOR, ByVal B As TV_3DVECTOR) As TV_3DVECTOR
+        Dim R As TV_3DVECTOR
+        R.x = A.x - B.x : R.y = A.y - B.y : R.z = A.z - B.z
+        Return R
+    End Function
+
+    Public Function VScale(ByVal A As TV_3DVECTOR, ByVal S As Single) As TV_3DVECTOR
+        Dim R As TV_3DVECTOR
+        R.x = A.x * S : R.y = A.y * S : R.z = A.z * S
+        Return R
+    End Function
+
+    Public Function VLength(ByVal A As TV_3DVECTOR) As Single
+        Return CSng(System.Math.Sqrt(A.x * A.x + A.y * A.y + A.z * A.z))
+    End Function
+
+    ' Unit vector along A; the zero vector is returned unchanged.
+    Public Function VNormalize(ByVal A As TV_3DVECTOR) As TV_3DVECTOR
+        Dim L As Single = VLength(A)
+        If L = 0 Then Return A
+        Return VScale(A, 1 / L)
+    End Function
+
+    Public Function GetDistance2D(ByVal X1 As Single, ByVal Y1 As Single, ByVal X2 As Single, ByVal Y2 As Single) As Single
+        Return CSng(System.Math.Sqrt((X2 - X1) ^ 2 + (Y2 - Y1) ^ 2))
+    End Function
+
+    Public Function GetDistance3D(ByVal X1 As Single, ByVal Y1 As Single, ByVal Z1 As Single, ByVal X2 As Single, ByVal Y2 As Single, ByVal Z2 As Single) As Single
+        Return CSng(System.Math.Sqrt((X2 - X1) ^ 2 + (Y2 - Y1) ^ 2 + (Z2 - Z1) ^ 2))
+    End Function
+
+    ' Angle in radians of the direction (X, Y), measured from +Y toward +X, in -pi..pi. For a
+    ' ground direction (x, z) this is the heading about the Y axis.
+    Public Function Direction2Ang(ByVal X As Single, ByVal Y As Single) As Single
+        Return CSng(System.Math.Atan2(X, Y))
+    End Function
+
+    ' Point at Radius from Center. HAngle turns about Y from +Z toward +X; VAngle is the
+    ' elevation, with negative values above the centre (y grows as VAngle falls).
+    Public Function MoveAroundPoint(ByVal Center As TV_3DVECTOR, ByVal Radius As Single, ByVal HAngle As Single, ByVal VAngle As Single) As TV_3DVECTOR
+        Dim R As TV_3DVECTOR
+        Dim Flat As Double = Radius * System.Math.Cos(VAngle)
+        R.x = CSng(Center.x + Flat * System.Math.Sin(HAngle))
+        R.y = CSng(Center.y - Radius * System.Math.Sin(VAngle))
+        R.z = CSng(Center.z + Flat * System.Math.Cos(HAngle))
+        Return R
+    End Function
+End Module
