@@ -31,6 +31,7 @@ Module Joystick_DirectX
         JoystickAssign.Combo1.Items.Clear()
         NumJsticks = 0
         For Each joyDevice In Manager.GetDevices(DeviceClass.GameControl, EnumDevicesFlags.AttachedOnly)
+            ReDim Preserve applicationDevice(NumJsticks)
             applicationDevice(NumJsticks) = New Device(joyDevice.InstanceGuid)
             NumJsticks += CShort(1)
         Next joyDevice
@@ -47,6 +48,8 @@ Module Joystick_DirectX
         ' NumJoy counts only devices that expose at least one axis, so list numbers can fall
         ' behind device indices when a device is skipped.
         NumJoy = 0
+        ReDim JoyHandle(NumJsticks)
+        ReDim JoyButtonNum(NumJsticks)
 
         For joystickNumber = 0 To NumJsticks - 1
             ' DirectInput needs the data format set before the device is acquired or its joystick
@@ -71,8 +74,8 @@ Module Joystick_DirectX
                 ' The label starts with the 0-based list number, e.g. "0 > " for the first usable
                 ' device.
                 JoystickAssign.Combo1.Items.Add(CStr(NumJoy) & " > " & buttonZero)
-                ' JoyHandle is indexed by device position and holds the list number.
-                JoyHandle(joystickNumber) = NumJoy
+                ' JoyHandle is indexed by list number and holds the device position.
+                JoyHandle(NumJoy) = joystickNumber
 
                 ' Buttons are counted from the module-level Jstate as last stored, not from this
                 ' device's object list.
