@@ -115,10 +115,10 @@ int WritePrivateProfileStringA(const char *section, const char *key, const char 
     char *text = read_file(file), *line, *end, *path, *ins = NULL;
     const char *nb, *ne, *vb, *ve;
     int in = 0, done = 0, ok;
-    char *entry = malloc(strlen(key) + strlen(value) + 4);
-    char *out = malloc(strlen(text) + strlen(section) + strlen(entry) + 8), *o = out;
+    char *entry = malloc(strlen(key) + strlen(value) + 4), *out, *o;
     FILE *f;
     sprintf(entry, "%s=%s\r\n", key, value);
+    o = out = malloc(strlen(text) + strlen(section) + strlen(entry) + 8);
     for (line = text; *line; line = *end ? end + 1 : end) {
         int kind;
         end = strchr(line, '\n');
