@@ -1,15 +1,55 @@
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
-' The program keeps its state in modules and default form instances, so the tests share one
-' process-wide set-up: the program's folder as MainPath and a fresh data folder as AppDataPath.
+' The program keeps its state in modules and default form instances, so all tests share one
+' process: the settings dialog is loaded once (which starts the engine), with the user's data
+' folder moved to a fresh temporary folder.
 Friend Module TestSetup
-    Public Sub UseFreshDataFolder()
-        EagleLander3D.Global_Renamed.MainPath = AppDomain.CurrentDomain.BaseDirectory.TrimEnd("/"c)
-        EagleLander3D.Global_Renamed.AppDataPath = System.IO.Path.Combine(System.IO.Path.GetTempPath(), "el3d-tests-" & Guid.NewGuid().ToString("N"))
-        Directory.CreateDirectory(EagleLander3D.Global_Renamed.AppDataPath)
+    Private Started As Boolean
+
+    Public ReadOnly Property Forms() As Global.EagleLander3D.My.MyProject.MyForms
+        Get
+            Return Global.EagleLander3D.My.MyProject.Forms
+        End Get
+    End Property
+
+    ' Loads the settings dialog as the program's start does: paths, engine, Eagle.ini, texts,
+    ' registration check and mission lists.
+    Public Sub StartProgram()
+        If Started Then Return
+        Started = True
+        Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", System.IO.Path.Combine(System.IO.Path.GetTempPath(), "el3d-tests-" & Guid.NewGuid().ToString("N")))
+        Forms.DriverDialog.Show()
+        Application.DoEvents()
+    End Sub
+
+    ' Presses Start and runs the flight loop; step is called every 50 ms until it returns True
+    ' (or the time is up), then the loop is ended and the call returns.
+    Public Sub Fly(ByVal stepFn As Func(Of Boolean), Optional ByVal seconds As Integer = 60)
+        StartProgram()
+        Dim t As New Timer With {.Interval = 50}
+        Dim clock = Stopwatch.StartNew()
+        AddHandler t.Tick, Sub()
+                               If stepFn() OrElse clock.Elapsed.TotalSeconds > seconds Then
+                                   t.Stop()
+                                   EagleLander3D.Global_Renamed.DoLoop = False
+                               End If
+                           End Sub
+        t.Start()
+        Forms.DriverDialog.Command2.PerformClick()
+        ' The flight may go on from the message loop (a restart runs from Timer_Test_Exit).
+        Do While t.Enabled
+            Application.DoEvents()
+            Threading.Thread.Sleep(1)
+        Loop
+    End Sub
+
+    ' A function key pressed the way a joystick button or a cockpit click reaches Check_Input.
+    Public Sub Press(ByRef key As EagleLander3D.JoystickData.ButtonParams)
+        key.Value = True
+        EagleLander3D.Global_Renamed.JoyButtonPushed = True
     End Sub
 
     Public Sub WriteIni(ByVal text As String)
-        File.WriteAllText(System.IO.Path.Combine(EagleLander3D.Global_Renamed.AppDataPath, "Eagle.ini"), text.Replace(vbLf, vbCrLf))
+        File.WriteAllText(EagleLander3D.Global_Renamed.AppDataPath & "/Eagle.ini", text.Replace(vbLf, vbCrLf))
     End Sub
 End Module
