@@ -245,6 +245,7 @@ Partial Friend Class DriverDialog
         Me.Command1.Size = New System.Drawing.Size(180, 25)
         Me.Command1.Name = "Command1"
         Me.Command1.Text = "Joystick assignments..."
+        Me.Command1.Enabled = False
         Me.Command5.Location = New System.Drawing.Point(364, 140)
         Me.Command5.Size = New System.Drawing.Size(180, 25)
         Me.Command5.Name = "Command5"

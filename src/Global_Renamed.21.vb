@@ -394,6 +394,8 @@ ErrorReport:
         Dim JoystickAssignLaunch As New JoystickAssign
 
         Init_Joysticks()
+        ' The assignments dialog may be opened before a flight reads them.
+        Get_Joystick_or_Keyboard_Ini()
         Init_Joy_LM()
         JoysticksInitialized = True
 

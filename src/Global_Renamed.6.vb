@@ -139,7 +139,7 @@ Partial Module Global_Renamed
                         JoystickAssign.Option2(i).Checked = True
 
                     Else
-                        JoystickAssign.Option2(i).BackColor = System.Drawing.ColorTranslator.FromOle(&H8000000F)
+                        JoystickAssign.Option2(i).BackColor = System.Drawing.SystemColors.Control
                     End If
                     i = i + 1
                     ' Only 28 button controls exist, indexes 0 to 27.

@@ -1128,7 +1128,7 @@ ErrorHandler:
         '*KeyAGS_Off*
         JoystickData.Write_Button_Ini_Setting(JoystickData.KeyAGS_Off, "AGS Off")
         '*KeyAGS_Hold*
-        JoystickData.Write_Button_Ini_Setting(JoystickData.KeyAGS_Hold, "AGS Off")
+        JoystickData.Write_Button_Ini_Setting(JoystickData.KeyAGS_Hold, "AGS Hold")
         '*KeyAGS_Auto*
         JoystickData.Write_Button_Ini_Setting(JoystickData.KeyAGS_Auto, "AGS Auto")
         '*KeyPGNS_Off*
@@ -1140,7 +1140,7 @@ ErrorHandler:
         '*KeyYawMode_Off*
         JoystickData.Write_Button_Ini_Setting(JoystickData.KeyYawMode_Off, "Yaw Mode Off")
         '*KeyYawMode_Pulse*
-        JoystickData.Write_Button_Ini_Setting(JoystickData.KeyYawMode_Pulse, "Yaw Mode Off")
+        JoystickData.Write_Button_Ini_Setting(JoystickData.KeyYawMode_Pulse, "Yaw Mode Pulse")
         '*KeyYawMode_Cont*
         JoystickData.Write_Button_Ini_Setting(JoystickData.KeyYawMode_Cont, "Yaw Mode Auto")
         '*KeyPitchMode_Off*
@@ -1280,6 +1280,19 @@ ErrorHandler:
 
         '*KeyStage*
         JoystickData.Write_Button_Ini_Setting(JoystickData.KeyStage, "KeyStage")
+        JoystickData.Write_Button_Ini_Setting(JoystickData.KeyStage_Safe_Down, "Stage Safe")
+        JoystickData.Write_Button_Ini_Setting(JoystickData.KeyStage_Fire_UP, "Stage Fire")
+        JoystickData.Write_Button_Ini_Setting(JoystickData.KeyStage_Toggle, "Stage Toggle")
+        JoystickData.Write_Button_Ini_Setting(JoystickData.KeyMasterArmOff_Down, "Master Arm Off")
+        JoystickData.Write_Button_Ini_Setting(JoystickData.KeyMasterArmFire_UP, "Master Arm Fire")
+        JoystickData.Write_Button_Ini_Setting(JoystickData.KeyMasterArm_Toggle, "Master Arm Toggle")
+        JoystickData.Write_Button_Ini_Setting(JoystickData.KeyEngAlt_Monitor_down, "Eng Alt Monitor Down")
+        JoystickData.Write_Button_Ini_Setting(JoystickData.KeyEngAlt_Monitor_up, "Eng Alt Monitor Up")
+        JoystickData.Write_Button_Ini_Setting(JoystickData.KeyEngAlt_Monitor_Toggle, "Eng Alt Monitor Toggle")
+        JoystickData.Write_Button_Ini_Setting(JoystickData.KeyEngineArmAPS_up, "Engine Arm APS")
+        JoystickData.Write_Button_Ini_Setting(JoystickData.KeyEngineArmOff_mid, "Engine Arm Off")
+        JoystickData.Write_Button_Ini_Setting(JoystickData.KeyEngineArmDPS_down, "Engine Arm DPS")
+        JoystickData.Write_Button_Ini_Setting(JoystickData.KeyEngineArm_Toggle, "Engine Arm Toggle")
 
 
         '*KeyPOV*

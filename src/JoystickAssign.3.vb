@@ -71,6 +71,8 @@ Partial Friend Class JoystickAssign
 		
 		Dim i As Integer
 		If FromSub Or IsInitializing Then Exit Sub
+		' Entry n is joystick n + 1, as Main_Loop_Joy reads it.
+		CurrentJoy = Combo1.SelectedIndex + 1
 		' Setting SelectedIndex below raises Combo2_SelectedIndexChanged. FromSub makes that
 		' handler exit, so refreshing the display does not change any assignment.
 		FromSub = True
@@ -280,13 +282,16 @@ Partial Friend Class JoystickAssign
 			Combo2.Item(i).Items.Add((LanguageStrings.AstrJoyTranslateZ))
 			Combo2.Item(i).Items.Add((LanguageStrings.AstrJoyNone))
 		Next i
+		' Refilling the lists cleared the rows; show the current joystick's functions again.
+		Combo1_SelectedIndexChanged(Combo1, eventArgs)
 	End Sub
 	Private Sub JoystickAssign_FormClosing(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
-        ' Cancel is read and written back unchanged, so the close always goes ahead.
         Dim Cancel As Boolean = eventArgs.Cancel
         Dim UnloadMode As System.Windows.Forms.CloseReason = eventArgs.CloseReason
-        ' This does the same size restore as Command1_Click, but this path neither sets ImDoneJoy
-        ' nor writes the ini.
+        ' The box ends the test screen like Command1_Click but without writing the ini. The form
+        ' is only hidden, so Main_Loop_Joy and Init_Joysticks keep using this instance.
+        ImDoneJoy = True
+        If UnloadMode = System.Windows.Forms.CloseReason.UserClosing Then Cancel = True : Me.Hide()
         FromSub = True
         Main_Display.Height = MainFormSize.Height
         Main_Display.Width = MainFormSize.Width

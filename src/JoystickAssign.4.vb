@@ -305,10 +305,10 @@ Partial Class JoystickAssign
 		' From index 47 the keypad digits follow in order, so index 47 + n maps to KeyKeyn for n
 		' from 0 to 9. Example: index 52 assigns KeyKey5.
 		List2.Items.Add((AstrKeyPad0))
-		List2.Items.Add((AstrKeyPad0))
-		List2.Items.Add((AstrKeyPad0))
-		List2.Items.Add((AstrKeyPad0))
-		List2.Items.Add((AstrKeyPad0))
+		List2.Items.Add((AstrKeyPad1))
+		List2.Items.Add((AstrKeyPad2))
+		List2.Items.Add((AstrKeyPad3))
+		List2.Items.Add((AstrKeyPad4))
 		List2.Items.Add((AstrKeyPad5))
 		List2.Items.Add((AstrKeyPad6))
 		List2.Items.Add((AstrKeyPad7))

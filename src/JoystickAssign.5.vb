@@ -30,7 +30,7 @@ Partial Friend Class JoystickAssign
 			' Changing SelectedIndex can raise List2's SelectedIndexChanged while FromSub is still
 			' True.
 			List2.SelectedIndex = -1
-			' The third argument runs from 0 to 98 with no gaps, one value per command, in the
+			' The third argument runs from 0 to 111 with no gaps, one value per command, in the
 			' order listed here. Keep that sequence when adding, removing or reordering commands.
 			JoystickData.Set_List_Index(KeyRODup, Index, 0)
 			JoystickData.Set_List_Index(KeyRODdown, Index, 1)
@@ -131,8 +131,21 @@ Partial Friend Class JoystickAssign
 			JoystickData.Set_List_Index(KeyThrottle_Auto, Index, 96)
 			JoystickData.Set_List_Index(KeyThrottle_Man, Index, 97)
 			JoystickData.Set_List_Index(KeyUndock, Index, 98)
+			JoystickData.Set_List_Index(KeyStage_Toggle, Index, 99)
+			JoystickData.Set_List_Index(KeyMasterArm_Toggle, Index, 100)
+			JoystickData.Set_List_Index(KeyEngAlt_Monitor_Toggle, Index, 101)
+			JoystickData.Set_List_Index(KeyEngineArm_Toggle, Index, 102)
+			JoystickData.Set_List_Index(KeyStage_Safe_Down, Index, 103)
+			JoystickData.Set_List_Index(KeyStage_Fire_UP, Index, 104)
+			JoystickData.Set_List_Index(KeyMasterArmOff_Down, Index, 105)
+			JoystickData.Set_List_Index(KeyMasterArmFire_UP, Index, 106)
+			JoystickData.Set_List_Index(KeyEngAlt_Monitor_up, Index, 107)
+			JoystickData.Set_List_Index(KeyEngAlt_Monitor_down, Index, 108)
+			JoystickData.Set_List_Index(KeyEngineArmAPS_up, Index, 109)
+			JoystickData.Set_List_Index(KeyEngineArmOff_mid, Index, 110)
+			JoystickData.Set_List_Index(KeyEngineArmDPS_down, Index, 111)
 			
-			' Cleared only after the last command (98) has been updated.
+			' Cleared only after the last command (111) has been updated.
 			FromSub = False
 		End If
 	End Sub

@@ -135,13 +135,13 @@ Module JoystickData
         Get_Button(KeyTelephoto, "Narrower Camera Angle", 27, "]")
         Get_Button(KeyResetSpotView, "Reset Spot View", ShiftOfs + 199, "Shift+Home")
         Get_Button(KeyAGS_Off, "AGS Off", 19, "R")
-        Get_Button(KeyAGS_Hold, "AGS Hold", 20, "T", "AGS Off")
+        Get_Button(KeyAGS_Hold, "AGS Hold", 20, "T")
         Get_Button(KeyAGS_Auto, "AGS Auto", 21, "Y")
         Get_Button(KeyPGNS_Off, "PGNS Off", 33, "F")
         Get_Button(KeyPGNS_Hold, "PGNS Hold", 34, "G")
         Get_Button(KeyPGNS_Auto, "PGNS Auto", 35, "H")
         Get_Button(KeyYawMode_Off, "Yaw Mode Off", 2, "1")
-        Get_Button(KeyYawMode_Pulse, "Yaw Mode Pulse", 3, "2", "Yaw Mode Off")
+        Get_Button(KeyYawMode_Pulse, "Yaw Mode Pulse", 3, "2")
         Get_Button(KeyYawMode_Cont, "Yaw Mode Auto", 4, "3")
         Get_Button(KeyPitchMode_Off, "Pitch Mode Off", 5, "4")
         Get_Button(KeyPitchMode_Pulse, "Pitch Mode Pulse", 6, "5")
@@ -208,7 +208,7 @@ Module JoystickData
         Get_Button(KeyAbort, "Abort", CtrlOfs + 30, "Ctrl+A", "KeyAbort")
         Get_Button(KeyStage, "Abort Stage", CtrlOfs + 32, "Ctrl+D", "KeyStage")
 
-        ' Write_Ini_Joy does not store these; their entries are looked for under Name.
+        ' Write_Ini_Joy does not store the two ATTMON functions, which the dialog does not list.
         Get_Button(KeyATTMON_PGNS, "ATTMON PGNS", 0, "")
         Get_Button(KeyATTMON_AGS, "ATTMON AGS", 0, "")
         Get_Button(KeyStage_Safe_Down, "Stage Safe", 39, ";")
