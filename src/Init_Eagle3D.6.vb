@@ -186,7 +186,7 @@ Partial Module Init_Eagle3D
 
         ' Binary mode reads fixed-layout ScoreData records back to back. The file must hold at
         ' least ten of them.
-        FileOpen(file, MainPath & "\score.dat", OpenMode.Binary, OpenAccess.Read)
+        FileOpen(file, AppDataPath & "\score.dat", OpenMode.Binary, OpenAccess.Read)
         For N = 1 To 10
             FileGet(file, ScoreData(N))
             PilotList.Text1.Item(N).Text = ScoreData(N).Pilot

@@ -766,12 +766,12 @@ exitchkevent:
 
         If ButtonLoadReplay.Clicked And ButtonLoadReplay.On_Renamed Then
             ButtonLoadReplay.Clicked = False
-            ButtonSQL = MainPath & "\Missions\" & Mission & "\Replay"
+            ButtonSQL = AppDataPath & "\Missions\" & Mission & "\Replay"
             ShowFileList(ButtonSQL)
         End If
         If ButtonSaveReplay.Clicked And ButtonSaveReplay.On_Renamed Then
             ButtonSaveReplay.Clicked = False
-            ButtonSQL = MainPath & "\Missions\" & Mission & "\Replay"
+            ButtonSQL = AppDataPath & "\Missions\" & Mission & "\Replay"
             ShowFileList(ButtonSQL)
         End If
 
@@ -789,7 +789,7 @@ exitchkevent:
                 Exit Sub
             Else
                 ButtonLoadReplay.On_Renamed = True
-                ButtonSQL = MainPath & "\Missions\" & Mission & "\Replay"
+                ButtonSQL = AppDataPath & "\Missions\" & Mission & "\Replay"
                 ShowFileList(ButtonSQL)
             End If
         End If
