@@ -1,10 +1,8 @@
 Imports EagleLander3D
 
 Public Class ReplayTests
-    ' Back at the settings dialog (where the flight's Exit leaves the user), flies until done:
-    ' the intro is left and the flight started by their keys.
+    ' Flies until done: the intro is left and the flight started by their keys.
     Friend Shared Sub FlyUntil(ByVal done As Func(Of Boolean), ByVal seconds As Integer)
-        Forms.DriverDialog.Show()
         Fly(Function()
                 If Global_Renamed.IntroScreen Then
                     Press(JoystickData.KeyExitIntro)

@@ -35,6 +35,8 @@ Friend Module TestSetup
                                End If
                            End Sub
         t.Start()
+        ' After a flight the dialog is shown again before its Start is pressed, as the program does.
+        Forms.DriverDialog.Show()
         Forms.DriverDialog.Command2.PerformClick()
         ' The flight may go on from the message loop (a restart runs from Timer_Test_Exit).
         Do While t.Enabled
