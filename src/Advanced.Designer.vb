@@ -35,6 +35,7 @@ Partial Friend Class Advanced
     Public WithEvents Label3 As System.Windows.Forms.Label
     Public WithEvents Label6 As System.Windows.Forms.Label
     Public WithEvents Label7 As System.Windows.Forms.Label
+    Public WithEvents Command1 As System.Windows.Forms.Button
     <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
         Dim Filters() As Object = {"None", "Nearestpoint", "Bilinear", "Trilinear", "Anisotropic", "Flatcubic", "Gaussiancubic"}
         Me.components = New System.ComponentModel.Container
@@ -56,6 +57,7 @@ Partial Friend Class Advanced
         Me.Label3 = New System.Windows.Forms.Label
         Me.Label6 = New System.Windows.Forms.Label
         Me.Label7 = New System.Windows.Forms.Label
+        Me.Command1 = New System.Windows.Forms.Button
         Me.SuspendLayout()
         '
         'Check boxes
@@ -135,13 +137,17 @@ Partial Friend Class Advanced
         Me.Combo6.Size = New System.Drawing.Size(130, 21)
         Me.Combo6.Name = "Combo6"
         Me.Combo6.Items.AddRange(New Object() {"Modulate", "Modulate2x", "Add", "AddSigned", "Subtract"})
+        Me.Command1.Location = New System.Drawing.Point(400, 160)
+        Me.Command1.Size = New System.Drawing.Size(80, 25)
+        Me.Command1.Name = "Command1"
+        Me.Command1.Text = "OK"
         '
         'Advanced
         '
         Me.ClientSize = New System.Drawing.Size(492, 198)
         Me.Controls.AddRange(New System.Windows.Forms.Control() {Me.Check1, Me.Check2, Me.Check3, Me.Check4, _
             Me.Check5, Me.Check6, Me.Check7, Me.CheckBox1, Me.Label1, Me.Combo1, Me.Label7, Me.Combo7, _
-            Me.Label2, Me.Combo2, Me.Label3, Me.Combo3, Me.Label6, Me.Combo6})
+            Me.Label2, Me.Combo2, Me.Label3, Me.Combo3, Me.Label6, Me.Combo6, Me.Command1})
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedDialog
         Me.MaximizeBox = False
         Me.MinimizeBox = False

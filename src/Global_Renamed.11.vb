@@ -374,10 +374,10 @@ Partial Module Global_Renamed
             INI.Write_Normal_Shutdown(NormalShutdown)
             Get_Driver_Dialog_Widget_Values()
         End If
-        ' The new process is started from the application folder, so the restart does not depend
-        ' on the working directory. End then stops this process at once, and nothing after this
-        ' call runs.
-        System.Diagnostics.Process.Start(My.Application.Info.DirectoryPath & "\EagleLander3D.exe")
+        ' The new process runs the program from its folder under Mono, so the restart does not
+        ' depend on the working directory. End then stops this process at once, and nothing after
+        ' this call runs.
+        System.Diagnostics.Process.Start("mono", """" & My.Application.Info.DirectoryPath & "/EagleLander3D.exe""")
         End
     End Sub
 

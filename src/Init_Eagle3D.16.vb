@@ -545,7 +545,7 @@ Partial Module Init_Eagle3D
         LMDescentShadowP2.Enable(onoff)
         LMDescentShadowP3.Enable(onoff)
         LMDescentShadowP4.Enable(onoff)
-        LMDescentPartsWithShadow.Enable(onoff)
+        If Not SimpleLM Then LMDescentPartsWithShadow.Enable(onoff)
 
         LMAscentShadow_Mesh.Enable(onoff)
         ' Outside the minimal install the branch below overrides this, so exactly one of the two

@@ -23,6 +23,7 @@ Partial Friend Class SoundSettings
     Public WithEvents Label1 As System.Windows.Forms.Label
     Public WithEvents Label2 As System.Windows.Forms.Label
     Public WithEvents Label3 As System.Windows.Forms.Label
+    Public WithEvents Command1 As System.Windows.Forms.Button
     <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
         Me.components = New System.ComponentModel.Container
         Me.HScroll_EngineVolume = New System.Windows.Forms.HScrollBar
@@ -31,6 +32,7 @@ Partial Friend Class SoundSettings
         Me.Label1 = New System.Windows.Forms.Label
         Me.Label2 = New System.Windows.Forms.Label
         Me.Label3 = New System.Windows.Forms.Label
+        Me.Command1 = New System.Windows.Forms.Button
         Me.SuspendLayout()
         '
         'Volumes 0 to 100; LargeChange 1 so that 100 can be reached
@@ -62,12 +64,16 @@ Partial Friend Class SoundSettings
         Me.HScroll_MusicVolume.Name = "HScroll_MusicVolume"
         Me.HScroll_MusicVolume.Maximum = 100
         Me.HScroll_MusicVolume.LargeChange = 1
+        Me.Command1.Location = New System.Drawing.Point(245, 96)
+        Me.Command1.Size = New System.Drawing.Size(80, 25)
+        Me.Command1.Name = "Command1"
+        Me.Command1.Text = "OK"
         '
         'SoundSettings
         '
-        Me.ClientSize = New System.Drawing.Size(340, 100)
+        Me.ClientSize = New System.Drawing.Size(340, 131)
         Me.Controls.AddRange(New System.Windows.Forms.Control() {Me.Label1, Me.HScroll_EngineVolume, _
-            Me.Label2, Me.HScroll_RCSVolume, Me.Label3, Me.HScroll_MusicVolume})
+            Me.Label2, Me.HScroll_RCSVolume, Me.Label3, Me.HScroll_MusicVolume, Me.Command1})
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedDialog
         Me.MaximizeBox = False
         Me.MinimizeBox = False
