@@ -628,13 +628,13 @@ Partial Module Global_Renamed
 
     Public Sub Launch_Browser_Store()
 
-        ' The registration form's window is the parent of the shell call. A null verb opens the
+        ' The registration form's window is the parent of the shell call. An empty verb opens the
         ' target with its default handler, and 1 shows the window normally.
         Dim hWnd As Integer = My.Forms.RegistrationOptions.Handle.ToInt32()
 
 
 
-        ShellExecute(hWnd, Nothing, "http://store.eSellerate.net/s.asp?s=YOUR_STORE_ID", Nothing, "C:\", 1)
+        ShellExecute(hWnd, "", "http://store.eSellerate.net/s.asp?s=YOUR_STORE_ID", "", "C:\", 1)
 
     End Sub
 
@@ -645,7 +645,7 @@ Partial Module Global_Renamed
 
         ' The page name carries the language suffix, so each language needs its own page under
         ' Help.
-        ShellExecute(hWnd, Nothing, MainPath & "/Help/whyregister" & LangExt & ".html", Nothing, "C:\", 1)
+        ShellExecute(hWnd, "", MainPath & "/Help/whyregister" & LangExt & ".html", "", "C:\", 1)
 
 
     End Sub

@@ -310,7 +310,7 @@ Module LanguageStrings
 
     ''' <summary>
     ''' Registration dialog texts. AstrNotRegisterd and AstrNotRegistered are separate fields with
-    ''' separate keys. AstrNotRegisteredTip is not passed to Get_Language_String in this module.
+    ''' separate keys.
     ''' </summary>
     Public AstrNotValid As String
     Public AstrVeryNice As String
@@ -389,7 +389,6 @@ Module LanguageStrings
     Public AstrBackMusic As String
     Public AstrSN As String
     Public AstrNotRegistered As String
-    Public AstrNotRegisteredTip As String
 
     ''' <summary>
     ''' Captions for the stage, master arm, engine alt monitor and engine arm switch keys. Their

@@ -69,6 +69,8 @@ Module eSellerate
                                                  RegisteredTo, "", _
                                                  "YOUR-PUBLISHER-KEY")
             expSN = "EAGLE3D"
+            ' The registration button tells "not registered" until a serial passes below.
+            DriverDialog.ToolTip1.SetToolTip(DriverDialog.Command4, AstrNotRegisterdTip)
 
             ' A positive result from the validator is still not enough: the serial must also carry
             ' the product prefix and must not be banned.
@@ -88,7 +90,6 @@ Module eSellerate
                 Else
                     iRet = 0
                     RegistrationOK = False
-                    DriverDialog.ToolTip1.SetToolTip(DriverDialog.Command4, AstrNotRegisteredTip)
                 End If
             Else
                 iRet = 0

@@ -1,5 +1,6 @@
 ' Stand-in for the TrueVision3D 6.5 engine (MTV3D65): meshes. They keep their transform and vertices and
-' draw nothing. World matrix = T(-center) * S * R * T(position) * parent's world matrix.
+' draw nothing; a vertex a mesh lacks (its model does not ship) reads as zeros.
+' World matrix = T(-center) * S * R * T(position) * parent's world matrix.
 Imports System.Collections.Generic
 
 Namespace Global.MTV3D65
@@ -127,7 +128,7 @@ Namespace Global.MTV3D65
             Return Verts.Count
         End Function
         Public Sub GetVertex(i As Integer, ByRef x As Single, ByRef y As Single, ByRef z As Single, ByRef nx As Single, ByRef ny As Single, ByRef nz As Single, ByRef tu As Single, ByRef tv As Single, ByRef tu2 As Single, ByRef tv2 As Single, ByRef color As Integer)
-            Dim v = Verts(i)
+            Dim v = If(i >= 0 AndAlso i < Verts.Count, Verts(i), New Vertex)
             x = v.P.x : y = v.P.y : z = v.P.z : nx = v.N.x : ny = v.N.y : nz = v.N.z
             tu = v.Tu1 : tv = v.Tv1 : tu2 = v.Tu2 : tv2 = v.Tv2 : color = v.Color
         End Sub
