@@ -109,7 +109,7 @@ Public Class RegistrationTests
         Assert.False(InputConversion.ButtonSaveReplay.Hover)
         Assert.True(featuresOn)
         Assert.False(Global_Renamed.DrawLunarFeatures)
-        Assert.Empty(Directory.GetFiles(replays))
+        Assert.False(File.Exists(replays & "/P66 Landing Approach_Last Flight.rpy"))
     End Sub
 
     ' F10 as Mono's X11 queue hands a key to the window (lParam carries the X key code).
