@@ -35,8 +35,8 @@ Partial Module Global_Renamed
         Draw_Help_Line(JoystickData.KeyCenterControls.KeyboardString, AstrCenterControls, 1)
         Draw_Help_Line(JoystickData.KeyPause.KeyboardString, AstrPause, 1)
         Draw_Help_Line(JoystickData.KeyUndock.KeyboardString, AstrUndock, 1)
-        Draw_Help_Line(JoystickData.KeyUndock.KeyboardString, AstrEngineShutdown, 1)
-        Draw_Help_Line(JoystickData.KeyUndock.KeyboardString, AstrPlantFlag, 1)
+        Draw_Help_Line(JoystickData.KeyKillEngine.KeyboardString, AstrEngineShutdown, 1)
+        Draw_Help_Line(JoystickData.KeyPlantFlag.KeyboardString, AstrPlantFlag, 1)
 
         ' The views group continues in column 1 under the basic commands. Its row count adds to
         ' that column's height.
@@ -125,8 +125,8 @@ Partial Module Global_Renamed
         Draw_Help_LineRS(JoystickData.KeyCenterControls.KeyboardString, AstrCenterControls, 1)
         Draw_Help_LineRS(JoystickData.KeyPause.KeyboardString, AstrPause, 1)
         Draw_Help_LineRS(JoystickData.KeyUndock.KeyboardString, AstrUndock, 1)
-        Draw_Help_LineRS(JoystickData.KeyUndock.KeyboardString, AstrEngineShutdown, 1)
-        Draw_Help_LineRS(JoystickData.KeyUndock.KeyboardString, AstrPlantFlag, 1)
+        Draw_Help_LineRS(JoystickData.KeyKillEngine.KeyboardString, AstrEngineShutdown, 1)
+        Draw_Help_LineRS(JoystickData.KeyPlantFlag.KeyboardString, AstrPlantFlag, 1)
 
         Draw_Help_LineRS("TITLE", AstrViews, 1)
         Draw_Help_LineRS(JoystickData.KeyVirtualView1.KeyboardString, AstrVirtualView1, 1)

@@ -1220,6 +1220,9 @@ Partial Module Global_Renamed
                     CameraMesh.ForceMatrixUpdate()
                     Camera.SetMatrix(CameraMesh.GetMatrix())
                     Call Draw_Instruments_to_RenderScreen()
+                    ' Help pages are written on the cockpit's clipboards, which the help views face.
+                    If DrawHelp <> 0 Then Call Draw_Help_ScreenRS()
+                    If DrawProgramHelp Then Call Draw_Program_Help_ScreenRS()
                 End If
             End If
             Call Sunline_Distance_Camera_Calculation(CameraLocation)
@@ -2163,6 +2166,9 @@ Partial Module Global_Renamed
                 TV8.DisplayFPS(False)
                 Call Draw_Menu()
             End If
+            ' Outside the virtual cockpit the help pages cover the screen.
+            If DrawHelp <> 0 And VirtualView = False Then Call Draw_Help_Screen()
+            If DrawProgramHelp And VirtualView = False Then Call Draw_Program_Help_Screen()
 
             If DeveloperLandMove = True Or DeveloperSurveyorMove = True Or DeveloperRockPlacement = True Or DeveloperRotateMoon <> 0 Then
                 If ScrnIndex <> 0 Then

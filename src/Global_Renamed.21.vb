@@ -419,6 +419,8 @@ ErrorReport:
         FullScreenColorDepth = SelectedVideoModeColorFormat
         FullScreenWidth = SelectedVideoModeWidth
         FullScreenHeight = SelectedVideoModeHeight
+        ' No video mode chosen: full screen is 800x600 at 16-bit colour, as in Re_Init_TV.
+        If FullScreenWidth = 0 Then FullScreenWidth = 800 : FullScreenHeight = 600 : FullScreenColorDepth = 16
         ' The texture mode is set before the intro textures load so that they use it.
         TextureFactory.SetTextureMode(Texture_Mode)
 

@@ -496,6 +496,7 @@ exitchkevent:
             ButtonContinue.On_Renamed = False
             Main_Display.TimerAverage.Enabled = True
             StartFlying = True
+            SimPaused = False
             DisplayQuitBox = False
             Master_Volume_Control()
         End If

@@ -775,18 +775,18 @@ ErrorHandler:
                         Main_Display.TimerKeyPress.Enabled = True
 
                     End If
-                    ' The view changes even before landing. Only when landed or in mission 99 does
-                    ' the fade start; otherwise a message is shown.
+                    ' Only when landed or in mission 99 does the view change and the fade start;
+                    ' otherwise a message is shown.
                     If KeyPressed = KeyEVAView.Keyboard Or KeyEVAView.Value Then
 
                         Main_Display.TimerKeyPress.Enabled = True
-
-                        Change_View(EVAView1)
+                        KeyEVAView.Value = False
 
                         If Not Landed And MissionNum <> 99 Then
                             Global.EagleLander3D.Program_Message(AstrPMNoEVAuntilLanding, 2000, &HFFFF0000, &HFF000000)
 
                         Else
+                            Change_View(EVAView1)
                             EVAFadeInOut = 1000
                             Effect.FadeOut(0)
                         End If
@@ -1147,7 +1147,7 @@ ErrorHandler:
         End If
         If InputEngine.IsKeyPressed(KeyDeadBand_Max.Keyboard) Or KeyDeadBand_Max.Value Then
             KeyDeadBand_Max.Value = False
-            Switch_Deadband.SwitchOn = 0
+            Switch_Deadband.SwitchOn = 1
             Set_DeadBand_Mode(Switch_Deadband.SwitchOn)
 
         End If
@@ -2957,7 +2957,7 @@ ErrorHandler:
     End Sub
     ''' <summary>
     ''' Builds a linear transition of about one second, one sample per frame at the current rate
-    ''' with a floor of 5. Indices run from 1 to CInt(FPS), so the arrays need that many entries,
+    ''' with a floor of 5. Indices run from 1 to CInt(FPS), and the arrays are sized to hold them,
     ''' and the last sample equals the target. Example: 30 FPS gives 30 samples, with sample 15
     ''' halfway. The frustum starts from the current VVFrustram.
     ''' </summary>
@@ -2969,6 +2969,7 @@ ErrorHandler:
         FPS = publicFPS
         If FPS < 5 Then FPS = 5
         ChangeViewSamp = CInt(1 * FPS)
+        ReDim ChangeViewPoint(ChangeViewSamp + 1), ChangeViewRotation(ChangeViewSamp + 1), ChangeViewFrustram(ChangeViewSamp + 1)
         For tp = 1 To ChangeViewSamp
             mRate = tp / ChangeViewSamp
             ChangeViewPoint(tp).x = FromPoint.x + (mRate * (ToPoint.x - FromPoint.x))

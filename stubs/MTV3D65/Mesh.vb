@@ -1,5 +1,5 @@
-' Stand-in for the TrueVision3D 6.5 engine (MTV3D65): meshes. They keep their transform and vertices and
-' draw nothing. World matrix = T(-center) * S * R * T(position) * parent's world matrix.
+' Stand-in for the TrueVision3D 6.5 engine (MTV3D65): meshes. They keep their transform, vertices and
+' texture and draw nothing. World matrix = T(-center) * S * R * T(position) * parent's world matrix.
 Imports System.Collections.Generic
 
 Namespace Global.MTV3D65
@@ -11,7 +11,7 @@ Namespace Global.MTV3D65
         Private Shared ReadOnly All As New List(Of TVMesh)   ' by mesh index; Nothing once destroyed
         Private Verts As New List(Of Vertex)
         Private Pos, Center As TV_3DVECTOR, Scl As TV_3DVECTOR = MX.Vec(1, 1, 1), R As TV_3DMATRIX = MX.Identity()
-        Private Parent As TVMesh, Index As Integer, Name As String = "", Enabled As Boolean = True, Collidable As Boolean
+        Private Parent As TVMesh, Index As Integer, Name As String = "", Enabled As Boolean = True, Collidable As Boolean, Texture As Integer
 
         Public Sub New()
             Register()
@@ -126,8 +126,9 @@ Namespace Global.MTV3D65
         Public Function GetVertexCount() As Integer
             Return Verts.Count
         End Function
+        ' A vertex the mesh lacks (its model is not shipped) reads as zero.
         Public Sub GetVertex(i As Integer, ByRef x As Single, ByRef y As Single, ByRef z As Single, ByRef nx As Single, ByRef ny As Single, ByRef nz As Single, ByRef tu As Single, ByRef tv As Single, ByRef tu2 As Single, ByRef tv2 As Single, ByRef color As Integer)
-            Dim v = Verts(i)
+            Dim v = If(i < Verts.Count, Verts(i), Nothing)
             x = v.P.x : y = v.P.y : z = v.P.z : nx = v.N.x : ny = v.N.y : nz = v.N.z
             tu = v.Tu1 : tv = v.Tv1 : tu2 = v.Tu2 : tv2 = v.Tv2 : color = v.Color
         End Sub
@@ -227,8 +228,13 @@ Namespace Global.MTV3D65
         End Sub
         Public Sub SetSphereMapping(enable As Boolean)
         End Sub
+        ' One texture for the whole mesh, the last one set.
         Public Sub SetTexture(texture As Integer, Optional group As Integer = -1)
+            Me.Texture = texture
         End Sub
+        Public Function GetTexture(Optional group As Integer = 0) As Integer
+            Return Texture
+        End Function
         Public Sub SetTextureClamping(enable As Boolean)
         End Sub
     End Class
