@@ -1,5 +1,5 @@
-' Stand-in for the TrueVision3D 6.5 engine (MTV3D65): meshes. They keep their transform and vertices and
-' draw nothing; a vertex a mesh lacks (its model does not ship) reads as zeros.
+' Stand-in for the TrueVision3D 6.5 engine (MTV3D65): meshes. They keep their transform, vertices and
+' texture and draw nothing; a vertex a mesh lacks (its model does not ship) reads as zeros.
 ' World matrix = T(-center) * S * R * T(position) * parent's world matrix.
 Imports System.Collections.Generic
 
@@ -12,7 +12,7 @@ Namespace Global.MTV3D65
         Private Shared ReadOnly All As New List(Of TVMesh)   ' by mesh index; Nothing once destroyed
         Private Verts As New List(Of Vertex)
         Private Pos, Center As TV_3DVECTOR, Scl As TV_3DVECTOR = MX.Vec(1, 1, 1), R As TV_3DMATRIX = MX.Identity()
-        Private Parent As TVMesh, Index As Integer, Name As String = "", Enabled As Boolean = True, Collidable As Boolean
+        Private Parent As TVMesh, Index As Integer, Name As String = "", Enabled As Boolean = True, Collidable As Boolean, Texture As Integer
 
         Public Sub New()
             Register()
@@ -228,8 +228,13 @@ Namespace Global.MTV3D65
         End Sub
         Public Sub SetSphereMapping(enable As Boolean)
         End Sub
+        ' One texture for the whole mesh, the last one set.
         Public Sub SetTexture(texture As Integer, Optional group As Integer = -1)
+            Me.Texture = texture
         End Sub
+        Public Function GetTexture(Optional group As Integer = 0) As Integer
+            Return Texture
+        End Function
         Public Sub SetTextureClamping(enable As Boolean)
         End Sub
     End Class
