@@ -26,6 +26,7 @@ Partial Module DSKY
                 ' The joystick flag is cleared so that a held button does not repeat on the next
                 ' poll.
                 JoystickData.KeyKeyVerb.Value = False
+                Store_DSKY_State2()
                 Main_Display.TimerKeyPress.Interval = 200
 
                 Main_Display.TimerKeyPress.Enabled = True
@@ -51,8 +52,9 @@ Partial Module DSKY
                     Exit Sub
                 End If
 
-                If JoyOn = False And NumLockState = False Then
+                If JoyOn = False And NumLockState = False And JoystickData.KeyKeyNoun.Value = False Then
                     Program_Message("NumLock must be on to operate DSKY", 2000, &HFFFF0000, &HFFFFFFFF)
+                    Exit Sub
                 End If
 
                 JoystickData.KeyKeyNoun.Value = False
@@ -327,8 +329,8 @@ Partial Module DSKY
                 Main_Display.TimerKeyPress.Enabled = True
                 Program_Message(LanguageStrings.AstrPMKeyReleased, 500, &HFF00FF00, &HFF000000)
                 KeyReleasePressed = True
-                ' KEY REL ends every entry mode. Without an alarm it only resets the lights and
-                ' leaves DSKY_Operation set.
+                ' KEY REL ends every entry mode. Without an alarm the DSKYReset timer ends the
+                ' operation 2 s later, and the program then restores its display.
                 DSKY_Key_Verb_Mode = False
                 DSKY_Key_Noun_Mode = False
                 DSKY_Accept_Data = False
@@ -358,6 +360,7 @@ Partial Module DSKY
                 Else
                     Main_Display.TimerKeyPress.Interval = 400
                     DSKY_Operation = True
+                    Main_Display.DSKYReset.Enabled = True
                     Reset_DSKY_Lights()
                 End If
 
@@ -420,10 +423,10 @@ Partial Module DSKY
     Public Function Format_for_Register_10(ByRef regnums As Single) As String
 
         If regnums < 0 Then
-            ' The value is rounded to a whole number, so 12.6 gives "p00013". Magnitudes of
+            ' The magnitude is rounded to a whole number, so -12.6 gives "m00013". Magnitudes of
             ' 99999.5 or more produce more than six characters, for example 123456 gives
             ' "p123456".
-            Format_for_Register_10 = "m" & VB6.Format(regnums, "00000")
+            Format_for_Register_10 = "m" & VB6.Format(Math.Abs(regnums), "00000")
         Else
             Format_for_Register_10 = "p" & VB6.Format(regnums, "00000")
         End If
@@ -433,7 +436,7 @@ Partial Module DSKY
     Public Function Format_for_Register_0(ByRef regnums As Single) As String
 
         If regnums < 0 Then
-            Format_for_Register_0 = "m" & VB6.Format(regnums, "00000")
+            Format_for_Register_0 = "m" & VB6.Format(Math.Abs(regnums), "00000")
         Else
             Format_for_Register_0 = "p" & VB6.Format(regnums, "00000")
         End If
@@ -442,15 +445,14 @@ Partial Module DSKY
 
 
     ''' <summary>
-    ''' Two decimals are kept and the point takes a character, so 5.678 gives "p005.68", which is
-    ''' seven characters.
+    ''' Two implied decimals, as registers are loaded, so 5.678 gives "p00568".
     ''' </summary>
     Public Function Format_for_Register_100(ByRef regnums As Single) As String
 
         If regnums < 0 Then
-            Format_for_Register_100 = "m" & VB6.Format(regnums, "000.00")
+            Format_for_Register_100 = "m" & VB6.Format(Math.Abs(regnums) * 100, "00000")
         Else
-            Format_for_Register_100 = "p" & VB6.Format(regnums, "000.00")
+            Format_for_Register_100 = "p" & VB6.Format(regnums * 100, "00000")
         End If
 
     End Function

@@ -239,8 +239,9 @@ Partial Module DSKY
 
                 DSKY_PRO_Pushed = True
 
-                ' After PRO the verb digits go back to the verb saved in DSKYState2.
+                ' After PRO the verb digits go back to the verb shown before VERB was pressed.
                 DSKY_Key_Verb_Data = DSKYState2.Verb_Data
+                DSKY_Operation = False
 
 
             Case "34"

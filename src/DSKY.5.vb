@@ -391,7 +391,7 @@ Partial Module DSKY
         DSKY_Activity_Next_Flash = 0
         PThrustAvgCount = 5
 
-        Program_Message("P70 " & AstrPMStarted, 1000, &HFFFF0000, &HFFFFFFFF)
+        Program_Message("P71 " & AstrPMStarted, 1000, &HFFFF0000, &HFFFFFFFF)
         Store_DSKY_State()
 
         ' Above 100 in horizontal speed, no powered track is computed and P12TrackComputed stays

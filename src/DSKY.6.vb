@@ -484,24 +484,19 @@ Partial Module DSKY
                 DSKY_Verb_Flash = True
                 DSKY_Noun_Flash = True
                 Store_DSKY_State()
-            End If
-            If DSKY_Key_Noun_Data = "81" Then
+            ElseIf DSKY_Key_Noun_Data = "81" Then
                 DSKY_Key_Verb_Data = "06"
                 DSKY_Key_Noun_Data = "42"
                 DSKY_Verb_Flash = True
                 DSKY_Noun_Flash = True
                 Store_DSKY_State()
-            End If
-            If DSKY_Key_Noun_Data = "42" Then
+            ElseIf DSKY_Key_Noun_Data = "42" Then
                 DSKY_Key_Verb_Data = "16"
                 DSKY_Key_Noun_Data = "45"
                 DSKY_Verb_Flash = True
                 DSKY_Noun_Flash = True
                 Store_DSKY_State()
-            End If
-
-
-            If DSKY_Key_Noun_Data = "45" Then
+            ElseIf DSKY_Key_Noun_Data = "45" Then
                 Terminate_Program()
             End If
 
@@ -533,7 +528,7 @@ Partial Module DSKY
                     DSKY_Verb_Flash = False
                     DSKY_Noun_Flash = False
                 Else
-                    Program_Message("Checklist Item: PGNS must be in Auto", 3000, &HFFFF0000, &HFFFFFFFF)
+                    Program_Message(AstrPMPGNStoAuto, 3000, &HFFFF0000, &HFFFFFFFF)
                     DSKY_Verb_Flash = True
                     DSKY_Noun_Flash = True
                 End If
@@ -675,17 +670,13 @@ Partial Module DSKY
                 DSKY_Verb_Flash = True
                 DSKY_Noun_Flash = True
                 Store_DSKY_State()
-            End If
-
-            If DSKY_Key_Verb_Data = "01" And DSKY_Key_Noun_Data = "71" Then
+            ElseIf DSKY_Key_Verb_Data = "01" And DSKY_Key_Noun_Data = "71" Then
                 DSKY_Key_Verb_Data = "06"
                 DSKY_Key_Noun_Data = "87"
                 DSKY_Verb_Flash = True
                 DSKY_Noun_Flash = True
                 Store_DSKY_State()
-            End If
-
-            If DSKY_Key_Verb_Data = "06" And DSKY_Key_Noun_Data = "87" Then
+            ElseIf DSKY_Key_Verb_Data = "06" And DSKY_Key_Noun_Data = "87" Then
                 DSKY_Key_Verb_Data = "54"
                 DSKY_Key_Noun_Data = "71"
                 DSKY_Verb_Flash = True
@@ -725,15 +716,15 @@ Partial Module DSKY
     End Sub
 
     ''' <summary>
-    ''' Copies the same fields as Store_DSKY_State.
+    ''' Copies the same fields as Store_DSKY_State into DSKYState2, the display V33 returns to.
     ''' </summary>
     Public Sub Store_DSKY_State2()
 
-        DSKYState.Noun_Data = DSKY_Key_Noun_Data
-        DSKYState.Verb_Data = DSKY_Key_Verb_Data
-        DSKYState.Noun_Flash = DSKY_Noun_Flash
-        DSKYState.Verb_Flash = DSKY_Verb_Flash
-        DSKYState.Prog_Data = DSKY_Prog_Data
+        DSKYState2.Noun_Data = DSKY_Key_Noun_Data
+        DSKYState2.Verb_Data = DSKY_Key_Verb_Data
+        DSKYState2.Noun_Flash = DSKY_Noun_Flash
+        DSKYState2.Verb_Flash = DSKY_Verb_Flash
+        DSKYState2.Prog_Data = DSKY_Prog_Data
 
     End Sub
 

@@ -92,16 +92,16 @@ Partial Module DSKY
                     R3DSKY_String = Format_for_Register_100(Radto360(DesiredGimbalAngles.Middle))
                 Case "33"
                     ' Each time register is built by joining the structure's fields in a fixed
-                    ' order. Hour4 is followed by a literal "0" and then Hour3 to Hour1.
-                    R1DSKY_String = TimeOfIgnition.Hour4 & "0" & TimeOfIgnition.Hour3 & TimeOfIgnition.Hour2 & TimeOfIgnition.Hour1
+                    ' order. Hour4 (the sign) is followed by "00" and then Hour3 to Hour1.
+                    R1DSKY_String = TimeOfIgnition.Hour4 & "00" & TimeOfIgnition.Hour3 & TimeOfIgnition.Hour2 & TimeOfIgnition.Hour1
                     R2DSKY_String = "p000" & TimeOfIgnition.Minute2 & TimeOfIgnition.Minute1
                     R3DSKY_String = "p0" & TimeOfIgnition.Second2 & TimeOfIgnition.Second1 & TimeOfIgnition.SecondH1 & TimeOfIgnition.SecondH2
                 Case "36"
-                    R1DSKY_String = MissionTime.Hour4 & "0" & MissionTime.Hour3 & MissionTime.Hour2 & MissionTime.Hour1
+                    R1DSKY_String = MissionTime.Hour4 & "00" & MissionTime.Hour3 & MissionTime.Hour2 & MissionTime.Hour1
                     R2DSKY_String = "p000" & MissionTime.Minute2 & MissionTime.Minute1
                     R3DSKY_String = "p0" & MissionTime.Second2 & MissionTime.Second1 & MissionTime.SecondH1 & MissionTime.SecondH2
                 Case "37"
-                    R1DSKY_String = TimeOfIgnition.Hour4 & "0" & TimeOfIgnition.Hour3 & TimeOfIgnition.Hour2 & TimeOfIgnition.Hour1
+                    R1DSKY_String = TimeOfIgnition.Hour4 & "00" & TimeOfIgnition.Hour3 & TimeOfIgnition.Hour2 & TimeOfIgnition.Hour1
                     R2DSKY_String = "p000" & TimeOfIgnition.Minute2 & TimeOfIgnition.Minute1
                     R3DSKY_String = "p0" & TimeOfIgnition.Second2 & TimeOfIgnition.Second1 & TimeOfIgnition.SecondH1 & TimeOfIgnition.SecondH2
                 Case "40"
@@ -118,11 +118,11 @@ Partial Module DSKY
                 Case "43"
                     ' Scaling by 100 keeps two decimal places within the integer digits. The
                     ' second format section is used for negative values.
-                    R1DSKY_String = VB6.Format(AscentState.Latitude * 100, "p00000;(m00000)")
-                    R2DSKY_String = VB6.Format(AscentState.Longitude * 100, "p00000;(m00000)")
+                    R1DSKY_String = VB6.Format(AscentState.Latitude * 100, "p00000;m00000")
+                    R2DSKY_String = VB6.Format(AscentState.Longitude * 100, "p00000;m00000")
                     ' 0.000164578834 is about the reciprocal of 6076.116, the divisor in nouns 49
                     ' and 78. With FtPerPixel at 6076.116, 1000 gives about 1000 * 10 = 10000.
-                    R3DSKY_String = VB6.Format(AscentState.DistancetoCenterofMoon * CSng(FtPerPixel) * 10 * 0.000164578834, "p00000;(m00000)")
+                    R3DSKY_String = VB6.Format(AscentState.DistancetoCenterofMoon * CSng(FtPerPixel) * 10 * 0.000164578834, "p00000;m00000")
                 Case "44"
                     R1DSKY_String = Format_for_Register_10(AposisMilesAboveSurface)
                     R2DSKY_String = Format_for_Register_10(PeriopsisMilesAboveSurface)
@@ -258,7 +258,7 @@ Partial Module DSKY
                         R3DSKY_String = "m" & R3DSKY_String
                     End If
                 Case "65"
-                    R1DSKY_String = MissionTime.Hour4 & "0" & MissionTime.Hour3 & MissionTime.Hour2 & MissionTime.Hour1
+                    R1DSKY_String = MissionTime.Hour4 & "00" & MissionTime.Hour3 & MissionTime.Hour2 & MissionTime.Hour1
                     R2DSKY_String = "p000" & MissionTime.Minute2 & MissionTime.Minute1
                     R3DSKY_String = "p0" & MissionTime.Second2 & MissionTime.Second1 & MissionTime.SecondH1 & MissionTime.SecondH2
                 Case "67"
@@ -330,6 +330,7 @@ Partial Module DSKY
                 Case "92"
                     DSKY_Verb_Flash = True
                     DSKY_Noun_Flash = True
+                    R1DSKY = PThrust * 100
                     R1DSKY_String = VB6.Format(Math.Abs(PThrust * 100), "00000")
                     If R1DSKY >= 0 Then
                         R1DSKY_String = "p" & R1DSKY_String
@@ -351,6 +352,7 @@ Partial Module DSKY
                         R3DSKY_String = "m" & R3DSKY_String
                     End If
                 Case "94"
+                    R1DSKY = 10 * AscentState.HorizontalV : R2DSKY = 10 * AscentState.RadialV : R3DSKY = AscentState.Altitude
                     R1DSKY_String = VB6.Format(Math.Abs(10 * AscentState.HorizontalV), "00000")
                     If R1DSKY >= 0 Then
                         R1DSKY_String = "p" & R1DSKY_String

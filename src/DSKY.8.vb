@@ -11,7 +11,7 @@ Partial Module DSKY
     End Sub
     ''' <summary>
     ''' Returns the keypad and display to idle: routine 0, verb 37 flashing, noun entry from digit
-    ''' 1, data accepted again.
+    ''' 1, data accepted again, as the first ENTER of V37 leaves it.
     ''' </summary>
     Public Sub Terminate_Program()
         DSKY_Enter_Pushed = False
@@ -24,6 +24,7 @@ Partial Module DSKY
         Reset_DSKY_Lights()
 
         DSKY_Key_Verb_Data = "37"
+        V37Set = True
         DSKY_Key_Noun_Data = "bb"
         DSKY_Key_Noun_Active_Digit = 1
         DSKY_Key_Noun_Mode = True

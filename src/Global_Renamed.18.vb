@@ -165,6 +165,7 @@ Partial Module Global_Renamed
             'NOTE MORE updates are in the surveyor landcall and the discrete landcall
 
 
+            Check_Numlock_CapsLock_State()
             Call Check_Input() 'Checks for input (key presses) and handles them
             Check_Input_2() 'Checks for input (key presses) and handles them
 
