@@ -500,6 +500,7 @@ Partial Module Global_Renamed
                         vData(Nextime).DeltaYaw = AngVelYaw.AngVel
                         vData(Nextime).DeltaPitch = AngVelPitch.AngVel
                         vData(Nextime).PThrust = PThrust
+                        vData(Nextime).DescentSpeed = DescentSpeed
                         If AutoThrottle = True Then
                             vData(Nextime).Throttle = 1
                         Else

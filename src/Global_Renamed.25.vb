@@ -435,6 +435,7 @@ Partial Module Global_Renamed
             ReplayFileNameLong = AppDataPath & "\Missions\" & Mission & "\Replay\" & FlightFileName & "_" & ReplayFileName & ".rpy"
         End If
 
+        System.IO.Directory.CreateDirectory(AppDataPath & "\Missions\" & Mission & "\Replay")
         NF = FreeFile()
         FileOpen(NF, ReplayFileNameLong, OpenMode.Binary, OpenAccess.Write)
         ' The fields are written one after another with no record numbers, so Load_Replay must
@@ -475,8 +476,7 @@ Partial Module Global_Renamed
             FilePut(NF, vData(i))
         Next i
 
-        ' With no argument, FileClose closes every file opened with FileOpen, not only NF.
-        FileClose()
+        FileClose(NF)
         System.Windows.Forms.Application.DoEvents()
 
     End Sub

@@ -1639,7 +1639,7 @@ ErrorHandler:
                 End If
                 If InputEngine.IsKeyPressed(KeyPitchDown.Keyboard) Then
                     ControlPosPitch = ControlPosPitch - (1 / MovementFactor)
-                    If ControlPosPitch < -100 Then ControlPosPitch = -500
+                    If ControlPosPitch < -100 Then ControlPosPitch = -100
                 End If
                 If MouseOn = False Then
 
@@ -1676,7 +1676,7 @@ ErrorHandler:
                 End If
                 If InputEngine.IsKeyPressed(KeyRollRight.Keyboard) Then
                     ControlPosRoll = ControlPosRoll - (1 / MovementFactor)
-                    If ControlPosRoll < -100 Then ControlPosRoll = -500
+                    If ControlPosRoll < -100 Then ControlPosRoll = -100
                 End If
                 If MouseOn = False Then
 
@@ -1718,7 +1718,7 @@ ErrorHandler:
 
 
                     ControlPosYaw = ControlPosYaw - (1 / MovementFactor)
-                    If ControlPosYaw < -100 Then ControlPosYaw = -500
+                    If ControlPosYaw < -100 Then ControlPosYaw = -100
 
                 End If
                 If MouseOn = False Then
@@ -1844,7 +1844,7 @@ ErrorHandler:
                     End If
                     If InputEngine.IsKeyPressed(KeyPitchDown.Keyboard) Then
                         ControlPosPitch = ControlPosPitch - (1 / MovementFactor)
-                        If ControlPosPitch < -100 Then ControlPosPitch = -500
+                        If ControlPosPitch < -100 Then ControlPosPitch = -100
                     End If
 
                     If InputEngine.IsKeyPressed(KeyRollLeft.Keyboard) Then

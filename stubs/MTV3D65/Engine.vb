@@ -94,8 +94,9 @@ Namespace Global.MTV3D65
         ' The picture is the cleared (black) back buffer, as nothing is drawn.
         Public Sub Screenshot(file As String, format As CONST_TV_IMAGEFORMAT)
             Dim s = WindowSize()
-            Using bmp As New Bitmap(s.Width, s.Height)
-                bmp.Save(file, If(format = CONST_TV_IMAGEFORMAT.TV_IMAGE_JPG, Imaging.ImageFormat.Jpeg, Imaging.ImageFormat.Bmp))
+            ' Written through System.IO, which maps the program's backslash paths (MONO_IOMAP).
+            Using bmp As New Bitmap(s.Width, s.Height), f = IO.File.Create(file)
+                bmp.Save(f, If(format = CONST_TV_IMAGEFORMAT.TV_IMAGE_JPG, Imaging.ImageFormat.Jpeg, Imaging.ImageFormat.Bmp))
             End Using
         End Sub
         Public Sub Clear(Optional zBufferOnly As Boolean = False)
