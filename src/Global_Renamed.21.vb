@@ -48,7 +48,8 @@ Partial Module Global_Renamed
         TestTerrainFix = False
         If BossScreen = True Then
             Console.Show()
-     
+            ' The console takes the keyboard; Activate alone gives it back only under a window manager.
+            Main_Display.Focus()
         End If
 
         DebugFile(AstrCreatingFonts, False, 0)
