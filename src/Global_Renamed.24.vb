@@ -382,7 +382,7 @@ Partial Module Global_Renamed
                 ' Divides by ten per fraction digit: "25" becomes 0.25.
                 VS = VS / (10 ^ Len(Segments(2)))
                 Base = Val(Segments(1))
-                If Base < 0 Then
+                If Base < 0 Or Left(Segments(1), 1) = "-" Then
                     ValiS = ((Base - VS) * (10 ^ Expval))
                 Else
                     ValiS = (Base + VS) * (10 ^ Expval)
@@ -398,7 +398,7 @@ Partial Module Global_Renamed
                 VS = Val(Segments(2))
                 VS = VS / (10 ^ Len(Segments(2)))
                 Base = Val(Segments(1))
-                If Base < 0 Then
+                If Base < 0 Or Left(Segments(1), 1) = "-" Then
                     ValiS = Base - VS
                 Else
                     ValiS = Base + VS
