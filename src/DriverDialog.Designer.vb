@@ -116,6 +116,7 @@ Partial Friend Class DriverDialog
         Me.Combo1.Location = New System.Drawing.Point(140, 9)
         Me.Combo1.Size = New System.Drawing.Size(200, 21)
         Me.Combo1.Name = "Combo1"
+        Me.Combo1.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
         Me.Label2.Location = New System.Drawing.Point(12, 40)
         Me.Label2.Size = New System.Drawing.Size(125, 17)
         Me.Label2.Name = "Label2"
@@ -123,6 +124,7 @@ Partial Friend Class DriverDialog
         Me.Combo2.Location = New System.Drawing.Point(140, 37)
         Me.Combo2.Size = New System.Drawing.Size(200, 21)
         Me.Combo2.Name = "Combo2"
+        Me.Combo2.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
         Me.Label3.Location = New System.Drawing.Point(12, 68)
         Me.Label3.Size = New System.Drawing.Size(125, 17)
         Me.Label3.Name = "Label3"

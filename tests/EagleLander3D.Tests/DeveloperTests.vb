@@ -90,7 +90,9 @@ Public Class DeveloperTests
     End Sub
 
     Private Sub X(ByVal cmd As String)
-        If cmd.StartsWith("key") OrElse cmd.StartsWith("mousemove") Then cmd = cmd.Insert(cmd.IndexOf(" "c), " --window " & Forms.Main_Display.Handle.ToInt64())
+        ' Held keys and buttons go to the focused window: the flight window, not the dialog.
+        If cmd.StartsWith("keydown") OrElse cmd.StartsWith("mousedown") Then X("windowfocus --sync " & Forms.Main_Display.Handle.ToInt64())
+        If cmd.StartsWith("key ") OrElse cmd.StartsWith("mousemove") Then cmd = cmd.Insert(cmd.IndexOf(" "c), " --window " & Forms.Main_Display.Handle.ToInt64())
         Process.Start(New ProcessStartInfo("xdotool", cmd) With {.UseShellExecute = False}).WaitForExit()
     End Sub
 

@@ -55,7 +55,7 @@ Public Class DskyTests
     Private Shared Sub Typed(c As Char)
         Dim names = "V=v N=n E=KP_Enter #=Num_Lock 0=KP_Insert 1=KP_End 2=KP_Down 3=KP_Next 4=KP_Left 5=KP_Begin 6=KP_Right 7=KP_Home 8=KP_Up 9=KP_Prior"
         Dim name = names.Split(" "c).First(Function(s) s(0) = c).Substring(2)
-        Process.Start(New ProcessStartInfo("xdotool", "key " & name) With {.UseShellExecute = False}).WaitForExit()
+        Process.Start(New ProcessStartInfo("xdotool", "windowfocus --sync " & Forms.Main_Display.Handle.ToInt64() & " key " & name) With {.UseShellExecute = False}).WaitForExit()
     End Sub
 
     <Fact>

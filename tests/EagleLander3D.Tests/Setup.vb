@@ -35,7 +35,9 @@ Friend Module TestSetup
                                End If
                            End Sub
         t.Start()
-        ' After a flight the dialog is shown again before its Start is pressed, as the program does.
+        ' After a flight the flight window is hidden and the dialog shown before its Start is
+        ' pressed, as the program does (shown again, the flight window takes the keyboard).
+        Forms.Main_Display.Hide()
         Forms.DriverDialog.Show()
         Forms.DriverDialog.Command2.PerformClick()
         ' The flight may go on from the message loop (a restart runs from Timer_Test_Exit).
