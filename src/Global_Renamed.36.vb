@@ -1,6 +1,5 @@
 Option Strict Off
 Option Explicit On
-Imports MTV3D65
 Partial Module Global_Renamed
     ' Positions read from SwitchOn. PGNS: 0 off, 1 attitude hold, 2 auto. Roll, pitch and yaw
     ' mode: 0 off, 1 pulse, 2 continuous.
