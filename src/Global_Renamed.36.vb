@@ -43,51 +43,36 @@ Partial Module Global_Renamed
         Return False
     End Function
 
+    ' The vector helpers the code calls unqualified are the engine math library's (Math).
     Public Function VSubtract(ByVal A As TV_3DVECTOR, ByVal B As TV_3DVECTOR) As TV_3DVECTOR
-        Dim R As TV_3DVECTOR
-        R.x = A.x - B.x : R.y = A.y - B.y : R.z = A.z - B.z
-        Return R
+        Return Math.VSubtract(A, B)
     End Function
 
     Public Function VScale(ByVal A As TV_3DVECTOR, ByVal S As Single) As TV_3DVECTOR
-        Dim R As TV_3DVECTOR
-        R.x = A.x * S : R.y = A.y * S : R.z = A.z * S
-        Return R
+        Return Math.VScale(A, S)
     End Function
 
     Public Function VLength(ByVal A As TV_3DVECTOR) As Single
-        Return CSng(System.Math.Sqrt(A.x * A.x + A.y * A.y + A.z * A.z))
+        Return Math.TVVec3Length(A)
     End Function
 
-    ' Unit vector along A; the zero vector is returned unchanged.
     Public Function VNormalize(ByVal A As TV_3DVECTOR) As TV_3DVECTOR
-        Dim L As Single = VLength(A)
-        If L = 0 Then Return A
-        Return VScale(A, 1 / L)
+        Return Math.VNormalize(A)
     End Function
 
     Public Function GetDistance2D(ByVal X1 As Single, ByVal Y1 As Single, ByVal X2 As Single, ByVal Y2 As Single) As Single
-        Return CSng(System.Math.Sqrt((X2 - X1) ^ 2 + (Y2 - Y1) ^ 2))
+        Return Math.GetDistance2D(X1, Y1, X2, Y2)
     End Function
 
     Public Function GetDistance3D(ByVal X1 As Single, ByVal Y1 As Single, ByVal Z1 As Single, ByVal X2 As Single, ByVal Y2 As Single, ByVal Z2 As Single) As Single
-        Return CSng(System.Math.Sqrt((X2 - X1) ^ 2 + (Y2 - Y1) ^ 2 + (Z2 - Z1) ^ 2))
+        Return Math.GetDistance3D(X1, Y1, Z1, X2, Y2, Z2)
     End Function
 
-    ' Angle in radians of the direction (X, Y), measured from +Y toward +X, in -pi..pi. For a
-    ' ground direction (x, z) this is the heading about the Y axis.
     Public Function Direction2Ang(ByVal X As Single, ByVal Y As Single) As Single
-        Return CSng(System.Math.Atan2(X, Y))
+        Return Math.Direction2Ang(X, Y)
     End Function
 
-    ' Point at Radius from Center. HAngle turns about Y from +Z toward +X; VAngle is the
-    ' elevation, with negative values above the centre (y grows as VAngle falls).
     Public Function MoveAroundPoint(ByVal Center As TV_3DVECTOR, ByVal Radius As Single, ByVal HAngle As Single, ByVal VAngle As Single) As TV_3DVECTOR
-        Dim R As TV_3DVECTOR
-        Dim Flat As Double = Radius * System.Math.Cos(VAngle)
-        R.x = CSng(Center.x + Flat * System.Math.Sin(HAngle))
-        R.y = CSng(Center.y - Radius * System.Math.Sin(VAngle))
-        R.z = CSng(Center.z + Flat * System.Math.Cos(HAngle))
-        Return R
+        Return Math.MoveAroundPoint(Center, Radius, HAngle, VAngle)
     End Function
 End Module
