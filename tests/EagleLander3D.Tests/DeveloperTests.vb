@@ -61,8 +61,6 @@ Public Class DeveloperTests
     ' done, quits to the dialog.
     Private Sub FlyWith(ByVal done As Func(Of Boolean), ParamArray script() As String)
         Dim i = 0, ticks = 0, held As String = Nothing, started = False, quitting = False
-        ' A flight ended by Fly alone leaves the dialog hidden, where its Start cannot be clicked.
-        Forms.DriverDialog.Show()
         Fly(Function()
                 If quitting Then
                     If Global_Renamed.DoLoop Then Press(JoystickData.KeyEscape)
@@ -91,9 +89,9 @@ Public Class DeveloperTests
 
     Private Sub X(ByVal cmd As String)
         ' Held keys and buttons go to the focused window: the flight window, not the dialog.
-        If cmd.StartsWith("keydown") OrElse cmd.StartsWith("mousedown") Then X("windowfocus --sync " & Forms.Main_Display.Handle.ToInt64())
-        If cmd.StartsWith("key ") OrElse cmd.StartsWith("mousemove") Then cmd = cmd.Insert(cmd.IndexOf(" "c), " --window " & Forms.Main_Display.Handle.ToInt64())
-        Process.Start(New ProcessStartInfo("xdotool", cmd) With {.UseShellExecute = False}).WaitForExit()
+        If cmd.StartsWith("keydown") OrElse cmd.StartsWith("mousedown") Then Xdo("windowfocus --sync %W")
+        If cmd.StartsWith("key ") OrElse cmd.StartsWith("mousemove") Then cmd = cmd.Insert(cmd.IndexOf(" "c), " --window %W")
+        Xdo(cmd)
     End Sub
 
     <Fact>

@@ -8,10 +8,7 @@ Public Class DskyTests
     ' holds. Returns how many checks held.
     Private Shared Function Run(key As Action(Of Char), ParamArray steps() As Object) As Integer
         Dim i = 0, done = 0, keys = "", frame = -1D
-        ' A flight ended by Fly stays on screen; quitting one hides it and shows the settings dialog,
-        ' where Fly starts the next.
         StartProgram()
-        If Not Forms.DriverDialog.Visible Then Quit()
         Fly(Function()
                 If IntroScreen Then Press(JoystickData.KeyExitIntro) : Return False
                 If Not StartFlying Then Press(JoystickData.KeyStart) : Return False
@@ -55,7 +52,7 @@ Public Class DskyTests
     Private Shared Sub Typed(c As Char)
         Dim names = "V=v N=n E=KP_Enter #=Num_Lock 0=KP_Insert 1=KP_End 2=KP_Down 3=KP_Next 4=KP_Left 5=KP_Begin 6=KP_Right 7=KP_Home 8=KP_Up 9=KP_Prior"
         Dim name = names.Split(" "c).First(Function(s) s(0) = c).Substring(2)
-        Process.Start(New ProcessStartInfo("xdotool", "windowfocus --sync " & Forms.Main_Display.Handle.ToInt64() & " key " & name) With {.UseShellExecute = False}).WaitForExit()
+        Xdo("windowfocus --sync %W key " & name)
     End Sub
 
     <Fact>

@@ -6,8 +6,7 @@ Imports EagleLander3D.JoystickData
 ' pilot's keyboard), function keys through Press.
 Public Class FlightTests
     Private Shared Sub Key(ByVal args As String)
-        Dim a = args.Split({" "c}, 2)
-        Process.Start("xdotool", a(0) & " --window " & Forms.Main_Display.Handle.ToString() & " " & a(1)).WaitForExit(5000)
+        Xdo(args.Insert(args.IndexOf(" "c), " --window %W"))
     End Sub
 
     ' A flight still on screen is left for the dialog (exit mode 1), where Start works again.

@@ -1,20 +1,6 @@
 Imports EagleLander3D
 
 Public Class ReplayTests
-    ' Flies until done: the intro is left and the flight started by their keys.
-    Friend Shared Sub FlyUntil(ByVal done As Func(Of Boolean), ByVal seconds As Integer)
-        Fly(Function()
-                If Global_Renamed.IntroScreen Then
-                    Press(JoystickData.KeyExitIntro)
-                ElseIf Not Global_Renamed.StartFlying Then
-                    Press(JoystickData.KeyStart)
-                Else
-                    Return done()
-                End If
-                Return False
-            End Function, seconds)
-    End Sub
-
     ' A menu button clicked, as Draw_Button marks it.
     Private Shared Sub Click(ByRef b As InputConversion.MenuButtonType)
         b.On_Renamed = True

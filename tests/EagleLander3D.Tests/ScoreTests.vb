@@ -6,7 +6,7 @@ Public Class ScoreTests
         StartProgram()
         Dim file = Global_Renamed.AppDataPath & "\score.dat", blank = System.IO.File.ReadAllBytes(file)
         Dim landedAt As Decimal = -1
-        ReplayTests.FlyUntil(Function()
+        FlyUntil(Function()
             If landedAt < 0 AndAlso Global_Renamed.Landed AndAlso Global_Renamed.KillEngine Then landedAt = Global_Renamed.TotalTime
             Return landedAt >= 0 AndAlso Global_Renamed.TotalTime > landedAt + 500
         End Function, 60)

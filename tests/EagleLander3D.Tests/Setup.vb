@@ -47,6 +47,26 @@ Friend Module TestSetup
         Loop
     End Sub
 
+    ' Flies until done: the intro is left and the flight started by their keys.
+    Public Sub FlyUntil(ByVal done As Func(Of Boolean), Optional ByVal seconds As Integer = 60)
+        Fly(Function()
+                If EagleLander3D.Global_Renamed.IntroScreen Then
+                    Press(EagleLander3D.JoystickData.KeyExitIntro)
+                ElseIf Not EagleLander3D.Global_Renamed.StartFlying Then
+                    Press(EagleLander3D.JoystickData.KeyStart)
+                Else
+                    Return done()
+                End If
+                Return False
+            End Function, seconds)
+    End Sub
+
+    ' Real X input through xdotool; %W stands for the flight window.
+    Public Sub Xdo(ByVal args As String, Optional ByVal wait As Boolean = True)
+        Dim p = Process.Start(New ProcessStartInfo("xdotool", args.Replace("%W", Forms.Main_Display.Handle.ToInt64().ToString())) With {.UseShellExecute = False})
+        If wait Then p.WaitForExit()
+    End Sub
+
     ' A function key pressed the way a joystick button or a cockpit click reaches Check_Input.
     Public Sub Press(ByRef key As EagleLander3D.JoystickData.ButtonParams)
         key.Value = True

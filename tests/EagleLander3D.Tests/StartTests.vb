@@ -9,16 +9,10 @@ Public Class StartTests
         Assert.StartsWith(System.IO.Path.GetTempPath(), Global_Renamed.AppDataPath)
 
         Dim startAltitude As Single = -1
-        Fly(Function()
-                ' The intro ends on its key, which opens the menu; the start key starts the flight.
-                If Global_Renamed.IntroScreen Then
-                    Press(JoystickData.KeyExitIntro)
-                ElseIf Not Global_Renamed.StartFlying Then
-                    Press(JoystickData.KeyStart)
-                End If
-                If Global_Renamed.StartFlying AndAlso startAltitude < 0 Then startAltitude = Global_Renamed.AltitudeF
-                Return startAltitude > 0 AndAlso Global_Renamed.AltitudeF < startAltitude - 20
-            End Function)
+        FlyUntil(Function()
+                     If startAltitude < 0 Then startAltitude = Global_Renamed.AltitudeF
+                     Return Global_Renamed.AltitudeF < startAltitude - 20
+                 End Function)
         Assert.True(startAltitude > 300, "flight never started")
         Assert.True(Global_Renamed.AltitudeF < startAltitude - 20, "the LM did not descend")
         Assert.False(Forms.DriverDialog.Visible)

@@ -4,14 +4,9 @@ Imports G = EagleLander3D.Global_Renamed
 ' Views, cockpit switches and the in-flight menu, driven by real keys and mouse on the flight
 ' window (xdotool) or by the key functions, as a player or a cockpit click reaches them.
 Public Class ViewTests
-    ' Real input on the flight window; a click runs on while the flight goes on.
-    Private Shared Sub X(args As String, Optional wait As Boolean = True)
-        Dim p = Process.Start(New ProcessStartInfo("xdotool", args.Replace("%W", Forms.Main_Display.Handle.ToInt64().ToString())) With {.UseShellExecute = False})
-        If wait Then p.WaitForExit()
-    End Sub
     ' A left click at a point of the 1600 x 1200 layout.
     Private Shared Sub Click(lx As Single, ly As Single)
-        X("mousemove --window %W " & CInt(lx * G.WidthFact) & " " & CInt(ly * G.HeightFact) & " mousedown 1 sleep 0.1 mouseup 1", False)
+        Xdo("mousemove --window %W " & CInt(lx * G.WidthFact) & " " & CInt(ly * G.HeightFact) & " mousedown 1 sleep 0.1 mouseup 1", False)
     End Sub
 
     ' Starts a flight (one press each of the intro and start keys, as a player does) and runs the
@@ -19,9 +14,6 @@ Public Class ViewTests
     Private Shared Sub Steps(ParamArray s() As Action)
         Dim i = 0, tick = 0, started = False
         StartProgram()
-        ' Back to the dialog as the end of a flight leaves it (Start is only clickable there, and
-        ' the flight window takes the keyboard when it is shown again).
-        If Not Forms.DriverDialog.Visible Then Forms.Main_Display.Hide() : Forms.DriverDialog.Show()
         Fly(Function()
                 If G.IntroScreen Then
                     If Not JoystickData.KeyExitIntro.Value Then Press(JoystickData.KeyExitIntro)
@@ -47,7 +39,7 @@ Public Class ViewTests
               Sub() Press(JoystickData.KeyVirtualView2),
               Sub()
                   virtual2 = G.VirtualView2.Enabled AndAlso G.VirtualView
-                  X("key --window %W F1")
+                  Xdo("key --window %W F1")
               End Sub,
               Sub()
                   overhead = G.VirtualViewHelp1.Enabled AndAlso G.Clip_Overhead.GetTexture() = G.RenderSurfaceCHelp.GetTexture()
@@ -56,11 +48,11 @@ Public Class ViewTests
               Sub() G.ColCount(1) = 0,
               Sub()
                   columns = G.ColCount(1)
-                  X("key --window %W F2")
+                  Xdo("key --window %W F2")
               End Sub,
               Sub()
                   console = G.VirtualViewHelp2.Enabled AndAlso G.Clip_Console.GetTexture() = G.RenderSurfacePHelp.GetTexture()
-                  X("key --window %W Escape")
+                  Xdo("key --window %W Escape")
               End Sub,
               Sub() Press(JoystickData.KeyEVAView),
               Sub()
@@ -69,17 +61,17 @@ Public Class ViewTests
               End Sub,
               Sub()
                   radius = G.PovR
-                  X("click 4")
+                  Xdo("click 4")
               End Sub,
               Sub()
                   radius = G.PovR / radius
-                  X("key --window %W F4")
+                  Xdo("key --window %W F4")
               End Sub,
               Sub()
                   full = G.FullScreen AndAlso G.ScreenWidth = 800
-                  X("key --window %W F4")
+                  Xdo("key --window %W F4")
               End Sub,
-              Sub() X("key --window %W F10"),
+              Sub() Xdo("key --window %W F10"),
               Nothing)
         Assert.True(virtual2, "virtual cockpit 2")
         Assert.True(overhead, "F1: help view facing the keyboard page")
@@ -103,9 +95,9 @@ Public Class ViewTests
               Nothing,
               Sub()
                   start = G.VirtualEVA
-                  X("keydown --window %W w")
+                  Xdo("keydown --window %W w")
               End Sub,
-              Sub() X("keyup --window %W w"))
+              Sub() Xdo("keyup --window %W w"))
         Assert.True(G.EVAView AndAlso G.EVAView1.Enabled, "EVA view")
         Assert.True(G.VirtualEVA.x < start.x, "walked along the ladder path")
     End Sub
@@ -119,9 +111,9 @@ Public Class ViewTests
         Steps(Sub()
                   Press(JoystickData.KeyAbort)    ' the stage switch is safe: no abort
                   Press(JoystickData.KeyVirtualView1)
-                  X("keydown --window %W x")
+                  Xdo("keydown --window %W x")
               End Sub,
-              Sub() X("keyup --window %W x"),
+              Sub() Xdo("keyup --window %W x"),
               Sub()
                   safe = G.ProgramMode = G.ProgramModeType.p66
                   deadband = G.Switch_Deadband.SwitchOn
