@@ -385,8 +385,8 @@ Partial Module DSKY
 		LPDInplaneShift = 0
 		PoweredLineLoc = 0
 		
-		' P64TotalTime still holds its value from before this start here, because it is only set
-		' to P64FlightTGO further down. If it was 99, the arguments are 0 and 990.
+		' P64TotalTime still holds the mission's P64 flight time (Get_Flight_Data) or the last
+		' P64's here; it is set to P64FlightTGO further down. If it was 99, the arguments are 0 and 990.
 		Tracking_Powered_P64(PoweredLineInitialP64, AscentState, 10 * (P64TotalTime - P64FlightTGO), P64TotalTime * 10)
 		
 		P64TGO.Hours = 0 : P64TGO.Minutes = 0 : P64TGO.SecondsD = P64FlightTGO

@@ -289,6 +289,7 @@ Partial Module Init_Eagle3D
         P64LowGateHeight = ValiS(Microsoft.VisualBasic.Left(DataBuffer, CPos))
         CPos = INI.GetPrivateProfileString(ItemList, "P64 Flight Time", "99", DataBuffer, BufferMax, FilePath)
         P64FlightTGO = ValiS(Microsoft.VisualBasic.Left(DataBuffer, CPos))
+        P64TotalTime = P64FlightTGO
         CPos = INI.GetPrivateProfileString(ItemList, "P64 LowGate Velocity Horizontal", "-50", DataBuffer, BufferMax, FilePath)
         P64LowGateVelocityH = ValiS(Microsoft.VisualBasic.Left(DataBuffer, CPos))
         CPos = INI.GetPrivateProfileString(ItemList, "P64 HighGate Velocity Horizontal", "-505", DataBuffer, BufferMax, FilePath)

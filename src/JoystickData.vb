@@ -184,7 +184,8 @@ Module JoystickData
         Get_Button(KeyKeyPro, "Key Pad Pro", NumOfs + 55, "Num *")
         Get_Button(KeyKeyNoun, "Key Pad Noun", 49, "N")
         Get_Button(KeyKeyVerb, "Key Pad Verb", 47, "V")
-        Get_Button(KeyKeyRele, "Key Pad Release", ShiftOfs + 37, "Shift+K")
+        ' KEY REL needs a key with no modifier: a Shift still held is latched after the key loop.
+        Get_Button(KeyKeyRele, "Key Pad Release", 221, "Menu")
         Get_Button(KeyRollLeft, "Roll Left", 203, "Left")
         Get_Button(KeyRollRight, "Roll Right", 205, "Right")
         Get_Button(KeyPitchUp, "Pitch Up", 200, "Up")
@@ -221,7 +222,8 @@ Module JoystickData
         Get_Button(KeyEngAlt_Monitor_up, "Eng Alt Monitor Up", 11, "0")
         Get_Button(KeyEngAlt_Monitor_Toggle, "Eng Alt Monitor Toggle", ShiftOfs + 41, "Shift+`")
         Get_Button(KeyEngineArmAPS_up, "Engine Arm APS", 15, "Tab")
-        Get_Button(KeyEngineArmOff_mid, "Engine Arm Off", 58, "Caps Lock")
+        ' Caps Lock sends no key message under Mono, so the middle position takes Pause.
+        Get_Button(KeyEngineArmOff_mid, "Engine Arm Off", 197, "Pause")
         Get_Button(KeyEngineArmDPS_down, "Engine Arm DPS", 70, "Scroll Lock")
         Get_Button(KeyEngineArm_Toggle, "Engine Arm Toggle", ShiftOfs + 15, "Shift+Tab")
     End Sub

@@ -50,7 +50,7 @@ Public Class DskyTests
     ' Keys typed through the X server, as a player types them; keypad digits by their NumLock-off
     ' names, which xdotool types without toggling NumLock ("#" is the NumLock key).
     Private Shared Sub Typed(c As Char)
-        Dim names = "V=v N=n E=KP_Enter #=Num_Lock 0=KP_Insert 1=KP_End 2=KP_Down 3=KP_Next 4=KP_Left 5=KP_Begin 6=KP_Right 7=KP_Home 8=KP_Up 9=KP_Prior"
+        Dim names = "V=v N=n E=KP_Enter K=Menu #=Num_Lock 0=KP_Insert 1=KP_End 2=KP_Down 3=KP_Next 4=KP_Left 5=KP_Begin 6=KP_Right 7=KP_Home 8=KP_Up 9=KP_Prior"
         Dim name = names.Split(" "c).First(Function(s) s(0) = c).Substring(2)
         Xdo("windowfocus --sync %W key " & name)
     End Sub
@@ -96,10 +96,22 @@ Public Class DskyTests
     End Sub
 
     <Fact>
-    Public Sub KEY_REL_returns_the_display_to_the_program()
-        Assert.Equal(2, Run(AddressOf Key,
+    Public Sub KEY_REL_typed_returns_the_display_to_the_program()
+        Assert.Equal(2, Run(Sub(c) If c = "K"c Then Typed(c) Else Key(c),
             "V1", Function() DSKY.DSKY_Light_KEYREL AndAlso DSKY.DSKY_Key_Verb_Data = "1b",
             "K", Function() DSKY.DSKY_Key_Verb_Data = "06" AndAlso DSKY.DSKY_Key_Noun_Data = "60" AndAlso Not DSKY.DSKY_Operation AndAlso Not DSKY.DSKY_Light_KEYREL))
+    End Sub
+
+    <Fact>
+    Public Sub V37_E_64_E_in_the_P66_flight_starts_P64_from_the_current_state_and_flies_on()
+        ' Below the low gate P64 hands over to P66 at once, as its guidance does.
+        Dim time = 0D
+        Assert.Equal(2, Run(AddressOf Key,
+            "V37E64E", Function() PoweredLineInitialP64(0).Altitude = P64StartState.Altitude AndAlso System.Math.Abs(P64StartState.Altitude - AscentState.Altitude) < 20,
+            "", Function()
+                    If time = 0 Then time = TotalTime
+                    Return TotalTime > time + 1000
+                End Function))
     End Sub
 
     <Fact>

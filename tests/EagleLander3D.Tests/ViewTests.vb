@@ -104,19 +104,21 @@ Public Class ViewTests
 
     <Fact>
     Public Sub Switches_toggle_by_key_and_a_click_on_the_abort_button_starts_P71()
-        Dim before, after As Integer(), deadband As Integer, safe As Boolean
+        Dim before, after As Integer(), deadband, engineArmOff As Integer, safe As Boolean
         Dim positions = Function() {G.Switch_PGNS.SwitchOn, G.Switch_AGS.SwitchOn, G.Switch_RollMode.SwitchOn, G.Switch_PitchMode.SwitchOn,
                                     G.Switch_YawMode.SwitchOn, G.Switch_Deadband.SwitchOn, G.Switch_RateScale.SwitchOn, G.XPointerSwitch.SwitchOn,
                                     G.AutoThrottleSwitch.SwitchOn, G.Switch_MasterArm_OffOn.SwitchOn, G.Switch_EngineArm.SwitchOn, G.Switch_Stage_SafeFire.SwitchOn}
         Steps(Sub()
                   Press(JoystickData.KeyAbort)    ' the stage switch is safe: no abort
-                  Press(JoystickData.KeyVirtualView1)
+                  Press(JoystickData.KeyVirtualView1) : Press(JoystickData.KeyEngineArmAPS_up)
                   Xdo("keydown --window %W x")
               End Sub,
-              Sub() Xdo("keyup --window %W x"),
+              Sub() Xdo("keyup --window %W x keydown --window %W Pause"),
+              Sub() Xdo("keyup --window %W Pause"),
               Sub()
                   safe = G.ProgramMode = G.ProgramModeType.p66
                   deadband = G.Switch_Deadband.SwitchOn
+                  engineArmOff = G.Switch_EngineArm.SwitchOn
                   before = positions()
                   Press(JoystickData.KeyPGNS_Toggle) : Press(JoystickData.KeyAGS_Toggle) : Press(JoystickData.KeyRollMode_Toggle)
                   Press(JoystickData.KeyPitchMode_Toggle) : Press(JoystickData.KeyYawMode_Toggle) : Press(JoystickData.KeyDeadBand_Toggle)
@@ -142,6 +144,7 @@ Public Class ViewTests
             Assert.Equal((before(k) + 1) Mod sizes(k), after(k))
         Next
         Assert.Equal(1, deadband)
+        Assert.Equal(1, engineArmOff)
         Assert.Equal(G.ProgramModeType.p71, G.ProgramMode)
     End Sub
 
