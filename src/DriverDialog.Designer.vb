@@ -43,6 +43,7 @@ Partial Friend Class DriverDialog
     Public WithEvents Command5 As System.Windows.Forms.Button
     Public WithEvents Command6 As System.Windows.Forms.Button
     Public WithEvents Command7 As System.Windows.Forms.Button
+    Public WithEvents Command8 As System.Windows.Forms.Button
     Public WithEvents Label1 As System.Windows.Forms.Label
     Public WithEvents Label2 As System.Windows.Forms.Label
     Public WithEvents Label3 As System.Windows.Forms.Label
@@ -88,6 +89,7 @@ Partial Friend Class DriverDialog
         Me.Command5 = New System.Windows.Forms.Button
         Me.Command6 = New System.Windows.Forms.Button
         Me.Command7 = New System.Windows.Forms.Button
+        Me.Command8 = New System.Windows.Forms.Button
         Me.Label1 = New System.Windows.Forms.Label
         Me.Label2 = New System.Windows.Forms.Label
         Me.Label3 = New System.Windows.Forms.Label
@@ -279,6 +281,10 @@ Partial Friend Class DriverDialog
         Me.Label17.Name = "Label17"
         Me.Label17.Text = "This flight will be scored."
         Me.Label17.Visible = False
+        Me.Command8.Location = New System.Drawing.Point(364, 336)
+        Me.Command8.Size = New System.Drawing.Size(180, 25)
+        Me.Command8.Name = "Command8"
+        Me.Command8.Text = "Pilots..."
         Me.Command2.Location = New System.Drawing.Point(364, 372)
         Me.Command2.Size = New System.Drawing.Size(85, 28)
         Me.Command2.Name = "Command2"
@@ -297,7 +303,7 @@ Partial Friend Class DriverDialog
             Me.Label12, Me.HScrollRocks, Me.Label14, Me.HScrollRockGraphic, Me.Label15, Me.HScroll_MasterVolume, _
             Me.Check_Sound, Me.Label16, Me.Option_Joystick, Me.Option_KeyBoard, Me.Option_Mouse, Me.Command1, _
             Me.Command5, Me.Command6, Me.Command7, Me.Command4, Me.Label13, Me.Label7, Me.Label10, Me.Label17, _
-            Me.Command2, Me.Command3})
+            Me.Command8, Me.Command2, Me.Command3})
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedDialog
         Me.MaximizeBox = False
         Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen

@@ -330,8 +330,7 @@ Partial Module Global_Renamed
                 PilotList.Label5(K).Text = CStr(ScoreData(K).TotalRace)
             Next K
 
-            ' With no argument this closes every file opened by FileOpen, not only FN.
-            FileClose()
+            FileClose(FN)
 
             ' Lets the PilotList labels repaint before returning.
             Application.DoEvents()
@@ -456,7 +455,7 @@ Partial Module Global_Renamed
                 Next
             End If
 
-            FileClose()
+            FileClose(FN)
 
             Application.DoEvents()
         End If

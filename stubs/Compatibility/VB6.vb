@@ -132,8 +132,12 @@ Namespace Global.Microsoft.VisualBasic.Compatibility.VB6
 
     Public Class TextBoxArray
         Inherits BaseControlArray(Of TextBox)
+        Public Event TextChanged As EventHandler
         Public Sub New(ByVal Container As IContainer)
             MyBase.New(Container)
+        End Sub
+        Protected Overrides Sub HookUp(ByVal o As TextBox)
+            AddHandler o.TextChanged, Sub(s, e) RaiseEvent TextChanged(s, e)
         End Sub
     End Class
 
