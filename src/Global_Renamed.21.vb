@@ -232,7 +232,6 @@ ErrorReport:
         TV8 = New TVEngine
         TV8.SetLicenseFile(My.Application.Info.DirectoryPath & "\EagleLander3D.lic")
 
-        TVDevice = New TVDeviceInfo
         TVIO = New TVInternalObjects
 
         ' Init_TV loads models on worker threads, so the engine has to allow multithreaded use.
@@ -422,8 +421,6 @@ ErrorReport:
         FullScreenColorDepth = SelectedVideoModeColorFormat
         FullScreenWidth = SelectedVideoModeWidth
         FullScreenHeight = SelectedVideoModeHeight
-        ' No video mode chosen: full screen is 800x600 at 16-bit colour, as in Re_Init_TV.
-        If FullScreenWidth = 0 Then FullScreenWidth = 800 : FullScreenHeight = 600 : FullScreenColorDepth = 16
         ' The texture mode is set before the intro textures load so that they use it.
         TextureFactory.SetTextureMode(Texture_Mode)
 

@@ -266,6 +266,14 @@ Partial Module Global_Renamed
             Case "Auto"
                 Texture_Mode = 2
         End Select
+
+        WidgetAsString = Advanced.Combo3.Text
+        Select Case WidgetAsString
+            Case "Z-Buffer"
+                SetDepthBufferL = 1
+            Case "W-Buffer"
+                SetDepthBufferL = 2
+        End Select
         ' This runs after every global above is set, so the saved settings match this dialog pass.
         Write_Ini()
         System.Windows.Forms.Application.DoEvents()

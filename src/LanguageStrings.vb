@@ -413,9 +413,10 @@ Module LanguageStrings
     ''' EagleLangEnglish.ini, in the program folder, and writes it into SActual. SActual is ByRef,
     ''' which is how each module field gets filled; the caller passes the field itself. If the file
     ''' or the key is missing, sDefault is used. A key that exists with an empty value gives "", not
-    ''' the default. Both the key and the default reach GetPrivateProfileString unchanged. A key
-    ''' with a trailing space is therefore looked up as written. The result never exceeds 127
-    ''' characters, because the buffer holds 128 and one place goes to the terminating null.
+    ''' the default. Both the key and the default reach GetPrivateProfileString unchanged. It
+    ''' ignores blanks at the ends of the key, so a key with a trailing space finds the entry
+    ''' without it. The result never exceeds 127 characters, because the buffer holds 128 and one
+    ''' place goes to the terminating null.
     ''' </summary>
     Public Sub Get_Language_String(ByRef StoUse As String, ByRef SActual As String, ByRef sDefault As String)
 

@@ -33,7 +33,7 @@ Partial Friend Class StarForm
         Me.Command1 = New System.Windows.Forms.Button
         Me.SuspendLayout()
         '
-        'Captions at x 12, fields at x 210; ranges are those the star code makes sense of
+        'Captions at x 12, fields at x 210; ranges take every value Get_Ini reads into the settings
         '
         Dim Captions() As String = {"Magnitude cut (0 - 1):", "Star size:", "Least brightness (tenths):", "Light cut (percent):"}
         Dim Fields() As System.Windows.Forms.NumericUpDown = {Me.NumStarMagCut1, Me.NumStarSize, Me.NumStarBrightness, Me.NumStarLightCut}
@@ -47,13 +47,17 @@ Partial Friend Class StarForm
         Me.NumStarMagCut1.Name = "NumStarMagCut1"
         Me.NumStarMagCut1.DecimalPlaces = 2
         Me.NumStarMagCut1.Increment = 0.05D
-        Me.NumStarMagCut1.Maximum = 1
+        Me.NumStarMagCut1.Minimum = Decimal.MinValue
+        Me.NumStarMagCut1.Maximum = Decimal.MaxValue
         Me.NumStarSize.Name = "NumStarSize"
-        Me.NumStarSize.Maximum = 10
+        Me.NumStarSize.Minimum = Integer.MinValue
+        Me.NumStarSize.Maximum = Integer.MaxValue
         Me.NumStarBrightness.Name = "NumStarBrightness"
-        Me.NumStarBrightness.Maximum = 10
+        Me.NumStarBrightness.Minimum = Integer.MinValue
+        Me.NumStarBrightness.Maximum = Integer.MaxValue
         Me.NumStarLightCut.Name = "NumStarLightCut"
-        Me.NumStarLightCut.Maximum = 100
+        Me.NumStarLightCut.Minimum = Integer.MinValue
+        Me.NumStarLightCut.Maximum = Integer.MaxValue
         Me.CheckStarInfo.Location = New System.Drawing.Point(12, 124)
         Me.CheckStarInfo.Size = New System.Drawing.Size(290, 20)
         Me.CheckStarInfo.Name = "CheckStarInfo"

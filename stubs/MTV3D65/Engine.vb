@@ -1,4 +1,4 @@
-' Stand-in for the TrueVision3D 6.5 engine (MTV3D65): engine, effects, lights, materials, textures and 2D.
+' Stand-in for the TrueVision3D 6.5 engine (MTV3D65): engine, device information, effects, lights, materials, textures and 2D.
 ' It draws nothing; one engine per process, so registries and window state are shared.
 Imports System.Collections.Generic
 Imports System.Diagnostics
@@ -115,7 +115,33 @@ Namespace Global.MTV3D65
         End Sub
     End Class
 
+    ' The X display the program runs on ($DISPLAY): each X screen is an adapter, named by the X
+    ' server's vendor, with one display mode, the screen's own size and colour depth (no mode is
+    ' switched, so no other is offered).
     Public Class TVDeviceInfo
+        Private Declare Function XOpenDisplay Lib "libX11.so.6" (name As IntPtr) As IntPtr
+        Private Declare Function XServerVendor Lib "libX11.so.6" (display As IntPtr) As IntPtr
+        Private Declare Function XScreenCount Lib "libX11.so.6" (display As IntPtr) As Integer
+        Private Declare Function XDisplayWidth Lib "libX11.so.6" (display As IntPtr, screen As Integer) As Integer
+        Private Declare Function XDisplayHeight Lib "libX11.so.6" (display As IntPtr, screen As Integer) As Integer
+        Private Declare Function XDefaultDepth Lib "libX11.so.6" (display As IntPtr, screen As Integer) As Integer
+        Private Shared ReadOnly Display As IntPtr = XOpenDisplay(IntPtr.Zero)
+
+        Public Function GetAdapterCount() As Integer
+            Return XScreenCount(Display)
+        End Function
+        Public Function GetAdapterName(adapter As Integer) As String
+            Return Runtime.InteropServices.Marshal.PtrToStringAnsi(XServerVendor(Display))
+        End Function
+        Public Function GetDisplayModeCount(adapter As Integer) As Integer
+            Return 1
+        End Function
+        ' Width and height in pixels, depth in bits of colour.
+        Public Sub GetDisplayMode(adapter As Integer, mode As Integer, ByRef width As Integer, ByRef height As Integer, ByRef depth As Integer)
+            width = XDisplayWidth(Display, adapter)
+            height = XDisplayHeight(Display, adapter)
+            depth = XDefaultDepth(Display, adapter)
+        End Sub
     End Class
     Public Class TVInternalObjects
     End Class

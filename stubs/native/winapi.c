@@ -47,9 +47,13 @@ static void trim(const char **b, const char **e)
     while (*e > *b && ((*e)[-1] == ' ' || (*e)[-1] == '\t' || (*e)[-1] == '\r')) (*e)--;
 }
 
+/* Section and key names match without case and, as on Windows, without the blanks at either
+   end of the name given. */
 static int same(const char *b, const char *e, const char *name)
 {
-    return (size_t)(e - b) == strlen(name) && strncasecmp(b, name, e - b) == 0;
+    const char *nb = name, *ne = name + strlen(name);
+    trim(&nb, &ne);
+    return e - b == ne - nb && strncasecmp(b, nb, e - b) == 0;
 }
 
 /* One line [b, e): returns 1 for a section header (name in *nb..*ne), 2 for key=value (key in
@@ -107,17 +111,20 @@ int GetPrivateProfileStringA(const char *section, const char *key, const char *d
 }
 
 /* Writes key=value into the section, creating file, section or key as needed; a new key goes
-   after the section's last line that is not blank. (Mono cannot pass Nothing for these
-   strings, so there is no delete form.) */
+   after the section's last line that is not blank. Section and key are written without the
+   blanks at their ends. (Mono cannot pass Nothing for these strings, so there is no delete
+   form.) */
 int WritePrivateProfileStringA(const char *section, const char *key, const char *value,
                                const char *file)
 {
     char *text = read_file(file), *line, *end, *path, *ins = NULL;
-    const char *nb, *ne, *vb, *ve;
+    const char *nb, *ne, *vb, *ve, *sb = section, *se = section + strlen(section), *kb = key,
+               *ke = key + strlen(key);
     int in = 0, done = 0, ok;
     char *entry = malloc(strlen(key) + strlen(value) + 4), *out, *o;
     FILE *f;
-    sprintf(entry, "%s=%s\r\n", key, value);
+    trim(&sb, &se), trim(&kb, &ke);
+    sprintf(entry, "%.*s=%s\r\n", (int)(ke - kb), kb, value);
     o = out = malloc(strlen(text) + strlen(section) + strlen(entry) + 8);
     for (line = text; *line; line = *end ? end + 1 : end) {
         int kind;
@@ -137,7 +144,7 @@ int WritePrivateProfileStringA(const char *section, const char *key, const char 
         memmove(ins + strlen(entry), ins, o - ins), memcpy(ins, entry, strlen(entry));
         o += strlen(entry);
     } else if (!done) {
-        o += sprintf(o, "[%s]\r\n%s", section, entry);
+        o += sprintf(o, "[%.*s]\r\n%s", (int)(se - sb), sb, entry);
     }
     path = unix_path(file);
     f = fopen(path, "wb");

@@ -119,4 +119,58 @@ Public Class SettingsTests
         Assert.Equal(9, Forms.DriverDialog.Combo3.Items.Count)
         Assert.Equal("Spot View 1", Forms.DriverDialog.Combo3.Items(6))
     End Sub
+
+    ' The card and mode lists come from the X display; the chosen mode is saved at Start, selected
+    ' again by the next start's Get_Ini and is the full-screen size.
+    <Fact>
+    Public Sub The_video_lists_show_the_display_and_the_chosen_mode_is_saved_and_read_back()
+        Dim dd = ShownDialog(), display = Screen.PrimaryScreen.Bounds
+        Assert.NotEqual("", dd.cboGroup(0).Text)
+        dd.cboGroup(2).SelectedIndex = dd.cboGroup(2).Items.Count - 1
+        Dim mode = dd.cboGroup(2).Text
+        Assert.StartsWith(display.Width & " x " & display.Height & " x ", mode)
+        Fly(Function() Global_Renamed.DoLoop)
+        Assert.Equal(CStr(Global_Renamed.SelectedCurrentVideoMode), INI.ProfileGetItem("Graphic Settings", "Video Mode", "", Global_Renamed.AppDataPath & "\Eagle.ini"))
+        Assert.Equal(display.Size, New Drawing.Size(Global_Renamed.FullScreenWidth, Global_Renamed.FullScreenHeight))
+        dd.cboGroup(2).SelectedIndex = -1
+        INI.Get_Ini()
+        Assert.Equal(mode, dd.cboGroup(2).Text)
+    End Sub
+
+    ' Eagle.ini holds the W-Buffer; Z-Buffer chosen in Advanced graphics is saved on OK.
+    <Fact>
+    Public Sub The_depth_buffer_chosen_in_Advanced_is_saved()
+        Dim dd = ShownDialog()
+        WriteIni("[Advanced Graphic Settings]" & vbLf & "SetDepthBuffer=2" & vbLf)
+        INI.Get_Ini()
+        dd.Command5.PerformClick()
+        Forms.Advanced.Combo3.SelectedItem = "Z-Buffer"
+        Forms.Advanced.Command1.PerformClick()
+        Assert.Equal("1", INI.ProfileGetItem("Advanced Graphic Settings", "SetDepthBuffer", "", Global_Renamed.AppDataPath & "\Eagle.ini"))
+    End Sub
+
+    ' A star value Get_Ini reads beyond the usual range still opens the Stars dialog with it.
+    <Fact>
+    Public Sub Stars_opens_with_any_star_value_Get_Ini_reads()
+        Dim dd = ShownDialog()
+        WriteIni("[Miscellaneous]" & vbLf & "Star Size=12" & vbLf)
+        INI.Get_Ini()
+        Forms.StarForm = Nothing   ' a new form, whose Load shows the values read
+        dd.Command6.PerformClick()
+        Assert.Equal(12D, Forms.StarForm.NumStarSize.Value)
+        Forms.StarForm.Command1.PerformClick()
+    End Sub
+
+    ' Keys passed with a blank at their end find their texts in the language file, as on Windows.
+    <Fact>
+    Public Sub Texts_whose_keys_end_in_a_blank_come_from_the_language_file()
+        StartProgram()
+        Dim langFile = Global_Renamed.MainPath & "/EagleLangEnglish.ini"
+        File.WriteAllText(langFile, "[English Language]" & vbCrLf & "AstrInitializingInputEngine=Starting the input" & vbCrLf)
+        LanguageStrings.Get_Language_Strings()
+        Dim text = LanguageStrings.AstrInitializingInputEngine
+        File.Delete(langFile)
+        LanguageStrings.Get_Language_Strings()
+        Assert.Equal("Starting the input", text)
+    End Sub
 End Class

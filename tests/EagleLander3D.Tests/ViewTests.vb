@@ -68,7 +68,7 @@ Public Class ViewTests
                   Xdo("key --window %W F4")
               End Sub,
               Sub()
-                  full = G.FullScreen AndAlso G.ScreenWidth = 800
+                  full = G.FullScreen AndAlso Forms.Main_Display.Bounds = New Drawing.Rectangle(0, 0, G.SelectedVideoModeWidth, G.SelectedVideoModeHeight)
                   Xdo("key --window %W F4")
               End Sub,
               Sub() Xdo("key --window %W F10"),
