@@ -143,8 +143,10 @@ Public Class DeveloperTests
         Dim scale = Global_Renamed.MoonCrustScale
         Assert.True(scale > 98763.86, "V scaled nothing")
         Global_Renamed.MoonCrustScale = 0
+        Global_Renamed.AllMoonScale = 0
         Restart()
         Assert.Equal(scale, Global_Renamed.MoonCrustScale, 0.1)
+        Assert.Equal(1.0!, Global_Renamed.AllMoonScale)   ' the scale in mode 4's MoonMatrix.el3
     End Sub
 
     <Fact>

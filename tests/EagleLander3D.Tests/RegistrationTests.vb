@@ -34,6 +34,7 @@ Public Class RegistrationTests
             Dim lines = File.ReadAllLines(opened)
             Assert.Contains("http://store.eSellerate.net/s.asp?s=YOUR_STORE_ID", lines)
             Assert.Contains(Global_Renamed.MainPath & "/Help/whyregister.html", lines)
+            Assert.True(File.Exists(Global_Renamed.MainPath & "/Help/whyregister.html"), "the page handed to the opener is missing")
         Finally
             Environment.SetEnvironmentVariable("PATH", oldPath)
         End Try

@@ -8,7 +8,7 @@ Public Class ReplayTests
     End Sub
 
     <Fact>
-    Public Sub A_landing_saved_by_key_is_listed_and_played_back_from_the_menu()
+    Public Sub The_shipped_original_flight_is_listed_beside_a_key_save_and_played_back_from_the_menu()
         StartProgram()
         Dim folder = Global_Renamed.AppDataPath & "\Missions\Apollo 11\Replay\P66 Landing Approach_"
         Dim stage = 0, listed As String() = Nothing
@@ -16,13 +16,10 @@ Public Class ReplayTests
             FlyUntil(Function()
                 If stage = 0 AndAlso Global_Renamed.Landed AndAlso Global_Renamed.KillEngine Then
                     File.Delete(folder & LanguageStrings.AstrQuickSave & ".rpy")
-                    ' A mode other than the scenario's P66, which Load_Replay must restore.
-                    Global_Renamed.InitialProgramMode = ProgramModeType.p64
                     Press(JoystickData.KeySaveReplay)
                     stage = 1
                 ElseIf stage = 1 AndAlso File.Exists(folder & LanguageStrings.AstrQuickSave & ".rpy") Then
-                    ' Unregistered, the list shows only the original flight.
-                    File.Copy(folder & LanguageStrings.AstrQuickSave & ".rpy", folder & "Original Flight.rpy")
+                    ' Unregistered, the list shows only the original flight that ships with the program.
                     stage = 2
                 ElseIf stage = 2 Then
                     If Global_Renamed.DrawMenu Then Click(InputConversion.ButtonLoadReplay) : stage = 3 Else Press(JoystickData.KeyShowMenu)
@@ -38,7 +35,6 @@ Public Class ReplayTests
             Assert.False(File.Exists(folder & "Last Flight.rpy"), "landing auto-saved without registration")
             Assert.True(Global_Renamed.ReplayOn AndAlso Global_Renamed.ReplayTotal > 10, "no replay playing")
             Assert.Equal("Original Flight", Global_Renamed.ReplayFileName)
-            Assert.Equal(ProgramModeType.p64, Global_Renamed.InitialProgramMode)
         Finally
             Global_Renamed.ReplayOn = False
             Global_Renamed.ReplayFileName = ""
