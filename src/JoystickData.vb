@@ -185,7 +185,8 @@ Module JoystickData
         Get_Button(KeyKeyNoun, "Key Pad Noun", 49, "N")
         Get_Button(KeyKeyVerb, "Key Pad Verb", 47, "V")
         ' KEY REL needs a key with no modifier: a Shift still held is latched after the key loop.
-        Get_Button(KeyKeyRele, "Key Pad Release", 221, "Menu")
+        ' (Mono's X keyboard can crash looking up the Menu key, so not that one.)
+        Get_Button(KeyKeyRele, "Key Pad Release", 183, "Print Screen")
         Get_Button(KeyRollLeft, "Roll Left", 203, "Left")
         Get_Button(KeyRollRight, "Roll Right", 205, "Right")
         Get_Button(KeyPitchUp, "Pitch Up", 200, "Up")

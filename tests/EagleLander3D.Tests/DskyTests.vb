@@ -50,7 +50,7 @@ Public Class DskyTests
     ' Keys typed through the X server, as a player types them; keypad digits by their NumLock-off
     ' names, which xdotool types without toggling NumLock ("#" is the NumLock key).
     Private Shared Sub Typed(c As Char)
-        Dim names = "V=v N=n E=KP_Enter K=Menu #=Num_Lock 0=KP_Insert 1=KP_End 2=KP_Down 3=KP_Next 4=KP_Left 5=KP_Begin 6=KP_Right 7=KP_Home 8=KP_Up 9=KP_Prior"
+        Dim names = "V=v N=n E=KP_Enter K=Print #=Num_Lock 0=KP_Insert 1=KP_End 2=KP_Down 3=KP_Next 4=KP_Left 5=KP_Begin 6=KP_Right 7=KP_Home 8=KP_Up 9=KP_Prior"
         Dim name = names.Split(" "c).First(Function(s) s(0) = c).Substring(2)
         Xdo("windowfocus --sync %W key " & name)
     End Sub
