@@ -255,12 +255,11 @@ Partial Module DSKY
 
         Dim RetVal As Single
 
-        RetVal = Val(Right(RegVal6, Len(RegVal6) - 1))
+        If OctalFlag = True Then RetVal = Val("&O" & Right(RegVal6, Len(RegVal6) - 1)) Else RetVal = Val(Right(RegVal6, Len(RegVal6) - 1))
         RetVal = RetVal / (10 ^ decdigs)
 
         ' Only a leading "m" negates the value; any other first character leaves it positive.
         If Left(RegVal6, 1) = "m" Then RetVal = -RetVal
-        If OctalFlag = True Then RetVal = CSng(Oct(RetVal))
 
         ConvertRegtoNum = RetVal
 
