@@ -136,7 +136,7 @@ Module DeveloperModule
             Select Case LandFunction
 
                 Case 1, 2
-                    ScaleIncrement(LandChangeNum) -= 1
+                    If ScaleIncrement(LandChangeNum) > 1 Then ScaleIncrement(LandChangeNum) -= 1
                     ScreenBufSimple("Scale Increment " & ScaleIncrement(LandChangeNum).ToString, &HFF00FF00)
 
 
@@ -180,7 +180,7 @@ Module DeveloperModule
 
                 If InputEngine.IsKeyPressed(CONST_TV_KEY.TV_KEY_J) And Not Main_Display.TimerKeyPress.Enabled Then
                     LandFunction += 1
-                    If LandFunction = 6 Then
+                    If LandFunction > 4 Then
                         LandFunction = 1
                     End If
                     Main_Display.TimerKeyPress.Enabled = True
