@@ -151,7 +151,7 @@ Partial Module Global_Renamed
         FuelRemaining = Fuel
         CurrentAscentFuel = AscentFuel
         UpwardsVelocity = CSng(StartState.RadialV)
-        Time1Index = StartSeg
+        Time1Index = StartSeg * deltaT
         T64S = CInt(StartSeg)
         SimState(CInt(StartSeg)) = StartState
 
@@ -226,7 +226,7 @@ Partial Module Global_Renamed
             For J = Segs To Lasts
                 A(J) = StartingGate
                 VelError = VelError - A(J)
-                AltitudeError = AltitudeError - VelError - 0.5 * A(J) ^ 2
+                AltitudeError = AltitudeError - VelError - 0.5 * A(J)
 
                 ' Once the downward speed drops below the low gate speed, that slot gets no
                 ' deceleration. ZeroAccelStart records the first such slot.
@@ -299,15 +299,15 @@ Partial Module Global_Renamed
                 ' The check latches once the constant-deceleration stopping time exceeds the time
                 ' left. After that, SmallVelocityR and HorizontalGate are never recomputed.
                 If Not CloseEnoughTocalculate Then
-                    TargetAltitude = SimState(T64S - 1).Altitude - P64LowGateHeight - LandSpeed + P64LowGateVelocityR * CSng(P64FlightTGO - Time1Index)
+                    TargetAltitude = SimState(T64S - 1).Altitude - P64LowGateHeight - LandSpeed + P64LowGateVelocityR * CSng(P64TotalTime - Time1Index)
                     NewStartingGate = (SimState(T64S - 1).RadialV - P64LowGateVelocityR) ^ 2 / TargetAltitude / 2
                     ' This comes from d = ½at², so t = sqrt(2d/a).
                     StoppingTime = (2 * TargetAltitude / NewStartingGate) ^ 0.5
 
-                    If StoppingTime > CSng(P64FlightTGO - Time1Index) Then
+                    If StoppingTime > CSng(P64TotalTime - Time1Index) Then
                         CloseEnoughTocalculate = True
                         SmallVelocityR = NewStartingGate
-                        HorizontalGate = (SimState(T64S - 1).HorizontalV + P64LowGateVelocityH) / (P64FlightTGO - Time1Index)
+                        HorizontalGate = (SimState(T64S - 1).HorizontalV + P64LowGateVelocityH) / (P64TotalTime - Time1Index)
                     End If
                 End If
             Else
@@ -464,7 +464,7 @@ Partial Module Global_Renamed
             End If
 
             SimState(T64S).AngleFromLandingSiteDegLong = 57.2957795130823D * SimState(T64S).AngleFromLandingSite
-            SimState(T64S).DistanceMilesFromLandingSite = CSng(FtPerPixel * AngleFromLandingSite) * MoonRadius / 6076.116!
+            SimState(T64S).DistanceMilesFromLandingSite = CSng(FtPerPixel * SimState(T64S).AngleFromLandingSite) * MoonRadius / 6076.116!
 
             ' The pitch follows the direction of the commanded force, converted to degrees and
             ' then back to radians.
@@ -663,7 +663,7 @@ Partial Module Global_Renamed
 
             ScreenBuf("YawRelative", 57.29578! * AngVelYaw.RelativeAngleRequested, "", -1, BLACK, 0.0!, 0.0!)
 
-            If AngVelYaw.RelativeAngleRequested < 0.00872664625997165 Then
+            If Abs(AngVelYaw.RelativeAngleRequested) < 0.00872664625997165 Then
                 PerformRCSThrustingFinished = True
             End If
         Else
