@@ -187,8 +187,17 @@ Partial Module Global_Renamed
                 YawError = AngVelYaw.AngleAttitudeHold
             End If
             AngVelRoll.RelativeAngleRequested = RollError
-            AngVelPitch.RelativeAngleRequested = PitchError * CosRollAngle - WorldYawAngleError * SinRollAngle
-            AngVelYaw.RelativeAngleRequested = PitchError * SinRollAngle + WorldYawAngleError * CosRollAngle
+            AngVelPitch.RelativeAngleRequested = PitchError * CosRollAngle - YawError * SinRollAngle
+            AngVelYaw.RelativeAngleRequested = PitchError * SinRollAngle + YawError * CosRollAngle
+            AngVelRoll.AError = 0.5 + 0.5 * AngVelRoll.RelativeAngleRequested
+            If (AngVelRoll.AError > 0.65) Then AngVelRoll.AError = 0.65
+            If (AngVelRoll.AError < 0.35) Then AngVelRoll.AError = 0.35
+            AngVelPitch.AError = 0.5 + 0.5 * AngVelPitch.RelativeAngleRequested
+            If (AngVelPitch.AError > 0.65) Then AngVelPitch.AError = 0.65
+            If (AngVelPitch.AError < 0.35) Then AngVelPitch.AError = 0.35
+            AngVelYaw.AError = 0.5 + 0.5 * AngVelYaw.RelativeAngleRequested
+            If (AngVelYaw.AError > 0.65) Then AngVelYaw.AError = 0.65
+            If (AngVelYaw.AError < 0.35) Then AngVelYaw.AError = 0.35
         End If
     End Sub
 
