@@ -97,9 +97,9 @@ Partial Module Global_Renamed
 
 
         FDAIBallCameraPoint.ForceMatrixUpdate()
-        RenderCamera.SetMatrix(FDAIBallCameraPoint.GetMatrix())
-        RenderCamera = RenderSurfaceRollCalc.GetCamera()
-        RenderCamera.SetViewFrustum(40, 5000, 0.01)
+        Dim RollCalcCamera As TVCamera = RenderSurfaceRollCalc.GetCamera()
+        RollCalcCamera.SetMatrix(FDAIBallCameraPoint.GetMatrix())
+        RollCalcCamera.SetViewFrustum(40, 5000, 0.01)
         RenderSurfaceRollCalc.StartRender()
         Screen2DImmediate.Action_Begin2D()
         ' A far point on +X and the origin are projected through the roll-calc camera. The screen

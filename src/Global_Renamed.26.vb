@@ -424,8 +424,8 @@ Partial Module Global_Renamed
     Public Sub Draw_FDAIBall()
 
         FDAIBallCameraPoint.SetPosition(0.0F, 0.0F, -50000.0F)
-        RenderCamera.SetMatrix(FDAIBallCameraPoint.GetMatrix)
         RenderCamera = RenderSurfaceFDAI.GetCamera
+        RenderCamera.SetMatrix(FDAIBallCameraPoint.GetMatrix)
         RenderCamera.SetViewFrustum(18.0F, 100000.0F, 100.0F)
         Dim VECTOR As TV_3DVECTOR = FDAIBallCameraPoint.GetWorldPosition(ZeroVector)
         Light.SetLightPosition(LightID3, VECTOR.x, VECTOR.y, VECTOR.z)
