@@ -39,7 +39,7 @@ Partial Module Global_Renamed
             ' Each vertex is read back first, so SetVertex changes only the position and keeps the
             ' normal, texture coordinates and colour already in the mesh.
             ScoreMesh.GetVertex(0, dummyX, dummyY, dummyZ, dummyNX, dummyNY, dummyNZ, dummyTU1, dummyTV1, dummyTU2, dummyTV2, dummyColor)
-            ScoreMesh.SetVertex(0, p0.x, p0.y, p0.z, dummyNX, dummyNY, dummyNZ, dummyTU1, dummyTV1, 1.0!, 1.0!, dummyColor)
+            ScoreMesh.SetVertex(0, p0.x, p0.y, p0.z, dummyNX, dummyNY, dummyNZ, dummyTU1, dummyTV1, dummyTU2, dummyTV2, dummyColor)
             ScoreMesh.GetVertex(1, dummyX, dummyY, dummyZ, dummyNX, dummyNY, dummyNZ, dummyTU1, dummyTV1, dummyTU2, dummyTV2, dummyColor)
             ScoreMesh.SetVertex(1, p1.x, p1.y, p1.z, dummyNX, dummyNY, dummyNZ, dummyTU1, dummyTV1, dummyTU2, dummyTV2, dummyColor)
             ScoreMesh.GetVertex(2, dummyX, dummyY, dummyZ, dummyNX, dummyNY, dummyNZ, dummyTU1, dummyTV1, dummyTU2, dummyTV2, dummyColor)
@@ -574,10 +574,10 @@ Partial Module Global_Renamed
                 Next
             End If
         Next br
-        ' When some but not all full-rock slots were filled, RocksEnable is cleared from slot
-        ' scurmsh through NumRocks.
+        ' When some but not all full-rock slots were filled, RocksEnable is cleared from the slot
+        ' after scurmsh through NumRocks.
         If scurmsh < NumRocks And scurmsh > 0 Then
-            For j = scurmsh To NumRocks
+            For j = scurmsh + 1 To NumRocks
                 RocksEnable(j) = False
             Next
         End If
