@@ -137,7 +137,7 @@ Partial Module Global_Renamed
             ' Movie capture replaces the measured step with a fixed step based on MovieFPS, so
             ' recorded frames are evenly spaced whatever the real render time.
             If CaptureMovie Then
-                timeElapsed = 1000.0! / MovieFPS
+                timeElapsed = 1.0! / MovieFPS
             End If
             TimerDif = timeElapsed
             ' TotalTime accumulates milliseconds. Replay sample times in vData are recorded and
@@ -661,14 +661,7 @@ Partial Module Global_Renamed
             End If
             If SimpleLM = False Then Call RenderSurface_Draw_Enva()
 
-            Dim XV, ZV As Single
             PadOffset = 0.6
-            ' XV, YV and ZV are the ship's offset from ReferenceLocation. They convert pad
-            ' positions into terrain coordinates.
-            XV = ShipLocation.x - ReferenceLocation.x
-            Dim YV As Single
-            YV = ShipLocation.y - ReferenceLocation.y
-            ZV = ShipLocation.z - ReferenceLocation.z
 
             AltitudeF = AscentState.Altitude
             Altitude = AltitudeF
@@ -729,7 +722,7 @@ Partial Module Global_Renamed
                         For VertsLoop = 0 To 3
                             'Determine distance above ground that each of the pads is
 
-                            PadOff = Land(CLand).GetHeight(Verts(VertsLoop).x - XV, Verts(VertsLoop).z) - ZV + BoulderOffset(VertsLoop)
+                            PadOff = Land(CLand).GetHeight(Verts(VertsLoop).x, Verts(VertsLoop).z) + BoulderOffset(VertsLoop)
                             VertexAlt(VertsLoop) = Verts(VertsLoop).y - PadOff
 
                             ' The contact light latches on the first frame any pad is between 0
@@ -910,7 +903,7 @@ Partial Module Global_Renamed
 
                     ' This runs once per Main_Loop call, guarded by LNDDone. It sets each leg's
                     ' final compression from the terrain height at the pad's own x and z, without
-                    ' the XV or ZV shift or BoulderOffset used in the contact test.
+                    ' the BoulderOffset used in the contact test.
                     If Landed = True And LNDDone = False Then
                         LNDDone = True
                         Dim heee As Single
