@@ -246,8 +246,8 @@ Partial Module Global_Renamed
             AverageSpotViewFPSSum += publicFPS
             AverageSpotViewFPS = AverageSpotViewFPSSum / AverageSpotViewFPSTotal
         End If
-        AverageCockpitViewFPS = publicFPS
-        AverageSpotViewFPS = publicFPS
+        If AverageCockpitViewFPSTotal = 0 Then AverageCockpitViewFPS = publicFPS
+        If AverageSpotViewFPSTotal = 0 Then AverageSpotViewFPS = publicFPS
         Exit Sub
     End Sub
     Public Sub Boulder_Collision_Test()
