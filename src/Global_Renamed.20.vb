@@ -661,6 +661,9 @@ Partial Module Global_Renamed
 
                 'copy to shipstates
                 AscentState = TempShipState
+                TempSngR = MissionStartX
+                TempSngP = MissionStartY
+                TempSngY = MissionStartZ
             Else
                 TempSngR = MissionStartX
                 TempSngP = MissionStartY
@@ -711,7 +714,7 @@ Partial Module Global_Renamed
             End If
 
             CSMState = Find_Ship_XYZ_from_Angle(CSMOrbitalStartParams.AngleInPlane, CSMOrbitalStartParams.AngleOutPlane, CSMOrbitalStartParams.OutofPlaneOffset, CSMOrbitalStartParams.Altitude, CSMOrbitalStartParams.VInplane, CSMOrbitalStartParams.VOutplane, CSMOrbitalStartParams.VelocityR)
-            CSMState.DistancetoCenterofMoon = MoonRadius + CSMOrbitalStartParams.Altitude
+            CSMState.DistancetoCenterofMoon = MoonRadius + CSMOrbitalStartParams.Altitude / FtPerPixel
 
             ' When docked, the CSM is placed at a fixed offset from the ascent stage. The attitude
             ' is set directly, with no separate yaw rotation.
@@ -851,7 +854,7 @@ Partial Module Global_Renamed
                 IntroPathTime = 0
                 StartFlying = False
                 AnywhereLocation.x = HistoricLandingSpot.x - 100
-                AnywhereLocation.z = HistoricLandingSpot.z - ReferenceLocation.z
+                AnywhereLocation.z = HistoricLandingSpot.z
                 AnywhereLocation.y = Land(0).GetHeight(AnywhereLocation.x - ReferenceLocation.x, AnywhereLocation.z - ReferenceLocation.z) + 3
 
                 ' The camera starts at the offset (-400, -160, -80) from the start values kept in
@@ -966,13 +969,13 @@ Partial Module Global_Renamed
                 LandFixed = False
             End If
             TempDir = Dir(MainPath & "\Missions\" & Mission & "\Land" & Temp & "1.ht")
-            If Len(TempDir) > 0 Then
+            If Len(TempDir) > 0 And LandFixed = True Then
                 LandFixed = True
             Else
                 LandFixed = False
             End If
             TempDir = Dir(MainPath & "\Missions\" & Mission & "\Land" & Temp & "2.ht")
-            If Len(TempDir) > 0 Then
+            If Len(TempDir) > 0 And LandFixed = True Then
                 LandFixed = True
             Else
                 LandFixed = False
@@ -982,8 +985,8 @@ Partial Module Global_Renamed
                 LandFixed = False
             End If
 
-            ' Land_Height_Fix runs only when both developer terrain flags are off and no fixed
-            ' height file was found.
+            ' Land_Height_Fix runs only when both developer terrain flags are off and not all three
+            ' height files were found.
             If DeveloperLandMove = False And TestTerrainFix = False Then
                 If LandFixed = False Then
                     Land_Height_Fix()
