@@ -30,6 +30,8 @@ Partial Module Global_Renamed
         Dim sSize As Integer
         Dim Threadtv8 As Thread
 
+        On Error GoTo ErrorReport
+
         TVIntialized = True
 
         ' GetPrivateProfileString fills this 128-character buffer and returns the count copied.
