@@ -411,7 +411,7 @@ Partial Module Global_Renamed
         ScoreData2.RaceAltitudeScore = RaceAltitudeScore
         ScoreData2.RaceTimeScore = CSng(RaceTimeScore)
 
-        ScoreData2.TotalRace = CInt(ScoreData2.ManualThrottleTime + ScoreData2.RaceAltitudeScore + ScoreData2.RaceTimeScore)
+        ScoreData2.TotalRace = CInt(ScoreData2.RaceManualThrottleTime + ScoreData2.RaceAltitudeScore + ScoreData2.RaceTimeScore)
 
         Dim NewTotalRace As Boolean
         If ReplayScoreOK = True Then
