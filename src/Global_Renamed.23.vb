@@ -251,9 +251,9 @@ Partial Module Global_Renamed
         Dim x_InitB_Renamed, y_InitB_Renamed, x_End_Renamed, y_End_Renamed As Single
         Dim ndigits As Integer
         ' "00" pads to two digits and rounds, so 7.6 shows as "08". Each character picks TexNums(0
-        ' to 9) through Val, so TexNums needs all ten digit textures. Only the first two
-        ' characters are drawn.
-        Dim numerals As String = VB6.Format(digit, "00")
+        ' to 9) through Val, so TexNums needs all ten digit textures. Values above 99
+        ' show as 99, as on the cockpit fuel display, so two characters are drawn.
+        Dim numerals As String = VB6.Format(System.Math.Min(digit, 99), "00")
         y_InitB_Renamed = top * HeightFact
         y_End_Renamed = Bottom * HeightFact
         Dim Color As Integer = RGBA(1.0#, 1.0#, 1.0#, 0.4!)
