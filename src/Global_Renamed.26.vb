@@ -747,11 +747,11 @@ Partial Module Global_Renamed
                     Select Case CLand
 
                         Case 0, 1
-                            If Y0 > Y1 Then Y_Draw = Y0
+                            If Y0 >= Y1 Then Y_Draw = Y0
                             If Y1 > Y0 Then Y_Draw = Y1
 
                         Case 2
-                            If Y1 > Y2 Then Y_Draw = Y1
+                            If Y1 >= Y2 Then Y_Draw = Y1
                             If Y2 > Y1 Then Y_Draw = Y2
                     End Select
 
