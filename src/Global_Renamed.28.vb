@@ -91,7 +91,7 @@ Partial Module Global_Renamed
                     End If
                     If z = 1 Then
 
-                        If (zl <= LandPositionZ(1) + LandWidth) Or (zl >= LandPositionZ(1) + LandInfo(1).Width - LandWidth) Or (xl <= LandPositionX(1) + LandWidth) Or (xl >= LandPositionX(1) + LandInfo(1).Width - LandWidth) Then
+                        If (zl < LandPositionZ(1) + LandWidth) Or (zl > LandPositionZ(1) + LandInfo(1).Width - LandWidth) Or (xl < LandPositionX(1) + LandWidth) Or (xl > LandPositionX(1) + LandInfo(1).Width - LandWidth) Then
                             ' Near the z start edge, h2a_result samples tile 2 on the border line
                             ' itself and h1a samples tile 1 at the inner edge of the band. The
                             ' other three edges follow the same pattern.
@@ -222,7 +222,7 @@ Partial Module Global_Renamed
                         '*************************************************
                         ' second pass for land 2 vs land 1
                     Else
-                        If (zl <= LandPositionZ(1) + LandWidth) Or (zl >= LandPositionZ(1) + LandInfo(1).Width - LandWidth) Or (xl <= LandPositionX(1) + LandWidth) Or (xl >= LandPositionX(1) + LandInfo(1).Width - LandWidth) Then
+                        If (zl < LandPositionZ(1) + LandWidth) Or (zl > LandPositionZ(1) + LandInfo(1).Width - LandWidth) Or (xl < LandPositionX(1) + LandWidth) Or (xl > LandPositionX(1) + LandInfo(1).Width - LandWidth) Then
                             If zl < (LandPositionZ(1) + LandWidth) Then
                                 yfirst = LandPositionZ(1) + LandWidth
                                 FractToTake = Fraction_Calc(zl, yfirst, LandPositionZ(1))
@@ -377,7 +377,7 @@ Partial Module Global_Renamed
                     End If
                     If z = 1 Then
 
-                        If (zl <= LandPositionZ(0) + LandWidth) Or (zl >= LandPositionZ(0) + LandInfo(0).Width - LandWidth) Or (xl <= LandPositionX(0) + LandWidth) Or (xl >= LandPositionX(0) + LandInfo(0).Width - LandWidth) Then
+                        If (zl < LandPositionZ(0) + LandWidth) Or (zl > LandPositionZ(0) + LandInfo(0).Width - LandWidth) Or (xl < LandPositionX(0) + LandWidth) Or (xl > LandPositionX(0) + LandInfo(0).Width - LandWidth) Then
                             If zl < (LandPositionZ(0) + LandWidth) Then
                                 yfirst = LandPositionZ(0) + LandWidth
                                 FractToTake = Fraction_Calc(zl, yfirst, LandPositionZ(0))
@@ -480,7 +480,7 @@ Partial Module Global_Renamed
                         '*************************************************
                         ' second pass for land 1 vs land 0
                     Else
-                        If (zl <= LandPositionZ(0) + LandWidth) Or (zl >= LandPositionZ(0) + LandInfo(0).Width - LandWidth) Or (xl <= LandPositionX(0) + LandWidth) Or (xl >= LandPositionX(0) + LandInfo(0).Width - LandWidth) Then
+                        If (zl < LandPositionZ(0) + LandWidth) Or (zl > LandPositionZ(0) + LandInfo(0).Width - LandWidth) Or (xl < LandPositionX(0) + LandWidth) Or (xl > LandPositionX(0) + LandInfo(0).Width - LandWidth) Then
                             If zl < (LandPositionZ(0) + LandWidth) Then
                                 yfirst = LandPositionZ(0) + LandWidth
                                 FractToTake = Fraction_Calc(zl, yfirst, LandPositionZ(0))
@@ -648,16 +648,16 @@ Partial Module Global_Renamed
         End If
 
         ' The checks run in order and later ones override earlier ones. Tile 2 over tile 0 is set
-        ' first, tile 1 over tile 0 replaces it, and tile 0 over tile 1 replaces both. Tile 2 is
-        ' never compared with tile 1.
+        ' first, tile 1 over tile 0 replaces it, and tile 0 over tile 1 replaces both. Tile 1 and
+        ' tile 0 replace an earlier result only when they are not below tile 2.
         If Side2H > TopMainH Then
             LandHit = 2
         End If
 
-        If SideH > TopMainH Then
+        If SideH > TopMainH And SideH >= Side2H Then
             LandHit = 1
         End If
-        If TopMainH > SideH Then
+        If TopMainH > SideH And TopMainH >= Side2H Then
             LandHit = 0
         End If
 
