@@ -466,7 +466,7 @@ Partial Module Global_Renamed
         Screen2DText.TextureFont_DrawText(LanguageStrings.AstrAlt & " " & VB6.Format(AscentState.Altitude, "#####"), (0.6 * ScreenWidth), InfoLineY + 2, GREEN, ScoreFont)
 
         Screen2DText.TextureFont_DrawText(LanguageStrings.AstrFwdV & " " & VB6.Format(AscentState.HorizontalV, "####.0"), (0.7 * ScreenWidth), InfoLineY + 2, GREEN, ScoreFont)
-        Screen2DText.TextureFont_DrawText("Periopsis " & VB6.Format(PerFuel, "###.0"), (0.82 * ScreenWidth), InfoLineY + 2, GREEN, ScoreFont)
+        Screen2DText.TextureFont_DrawText(LanguageStrings.AstrFuel & " " & VB6.Format(PerFuel, "###.0"), (0.82 * ScreenWidth), InfoLineY + 2, GREEN, ScoreFont)
         Screen2DText.TextureFont_DrawText("P63 Secs " & VB6.Format(P63Time.Seconds, "###"), (0.92 * ScreenWidth), InfoLineY + 2, GREEN, ScoreFont)
 
         '***************************************************
