@@ -134,7 +134,7 @@ Partial Module Global_Renamed
 
         'SBL:=Holder_Small_Reserve, SBS:= Holder_Small
         If DoSmall2 = True And ChSR > 0 Then
-            For I2 = 0 To ChSR
+            For I2 = 0 To ChSR - 1
                 Int3 = Holder_Small_Reserve(I2)
                 AlphaTemp = FeatureDraw_Small(Int3).Alpha
                 Feature_Small_Sticks(Int3).SetColor(UpgradeSupport.TVGlobals.RGBA(0.6, 0.6, 1.0, AlphaTemp))
@@ -154,7 +154,7 @@ Partial Module Global_Renamed
         End If
 
         If DoSmall1 = True And ChSC > 0 Then
-            For I2 = 0 To ChSC
+            For I2 = 0 To ChSC - 1
                 Int3 = Holder_Small(I2)
                 AlphaTemp = FeatureDraw_Small(Int3).Alpha
                 Feature_Small_Sticks(Int3).SetColor(UpgradeSupport.TVGlobals.RGBA(0.6, 0.6, 1.0, AlphaTemp))
@@ -225,7 +225,7 @@ Partial Module Global_Renamed
         End If
 
         If DoMedium2 Then
-            For I2 = 0 To ChMR
+            For I2 = 0 To ChMR - 1
                 Int3 = Holder_Medium_Reserve(I2)
                 AlphaTemp = FeatureDraw_Medium(Int3).Alpha
                 Feature_Medium_Sticks(Int3).SetColor(UpgradeSupport.TVGlobals.RGBA(0.3, 1.0, 0.3, AlphaTemp))
@@ -243,7 +243,7 @@ Partial Module Global_Renamed
             If ChM = 0 Then ChMR = 0
         End If
         If DoMedium1 Then
-            For I2 = 0 To ChMC
+            For I2 = 0 To ChMC - 1
                 Int3 = Holder_Medium(I2)
                 AlphaTemp = FeatureDraw_Medium(Int3).Alpha
                 Feature_Medium_Sticks(Int3).SetColor(UpgradeSupport.TVGlobals.RGBA(0.3, 1.0, 0.3, AlphaTemp))
@@ -317,7 +317,7 @@ Partial Module Global_Renamed
 
         If DoLarge2 Then
 
-            For I2 = 0 To ChLR
+            For I2 = 0 To ChLR - 1
                 Int3 = Holder_Large_Reserve(I2)
                 AlphaTemp = FeatureDraw_Large(Int3).Alpha
                 Feature_Large_Sticks(Int3).SetColor(UpgradeSupport.TVGlobals.RGBA(1.0, 1.0, 0.1, AlphaTemp))
@@ -336,7 +336,7 @@ Partial Module Global_Renamed
         End If
         If DoLarge1 Then
 
-            For I2 = 0 To ChLC
+            For I2 = 0 To ChLC - 1
                 Int3 = Holder_Large(I2)
                 AlphaTemp = FeatureDraw_Large(Int3).Alpha
                 Feature_Large_Sticks(Int3).SetColor(UpgradeSupport.TVGlobals.RGBA(1.0, 1.0, 0.1, AlphaTemp))
@@ -473,7 +473,7 @@ Partial Module Global_Renamed
 
             'IF IGNORE VALUE ON LINE, AND LAST ONE...
 
-            If OrbitalLine(III).x <> -999 Or OrbitalLine(II).x <> -999 Then
+            If OrbitalLine(III).x <> -999 And OrbitalLine(II).x <> -999 Then
 
                 ' Points are drawn relative to ReferenceLocation and divided by Scl.
                 Screen2DImmediate.Draw_Line3D((OrbitalLine(II).x - ReferenceLocation.x) / Scl, (OrbitalLine(II).y - ReferenceLocation.y) / Scl, (OrbitalLine(II).z - ReferenceLocation.z) / Scl, (OrbitalLine(III).x - ReferenceLocation.x) / Scl, (OrbitalLine(III).y - ReferenceLocation.y) / Scl, (OrbitalLine(III).z - ReferenceLocation.z) / Scl, LineColor)
@@ -555,7 +555,7 @@ Partial Module Global_Renamed
     Sub Draw_Orbital_Line_Over_Landing_Site(ByRef OrbitalLine() As TV_3DVECTOR, ByRef LineColor As Integer)
         Dim I As Integer
         'IGNORE LINES 360->1
-        If OrbitalLine(I + 1).x <> -999 Or OrbitalLine(I).x <> -999 Then
+        If OrbitalLine(358).x <> -999 And OrbitalLine(359).x <> -999 And OrbitalLine(0).x <> -999 And OrbitalLine(1).x <> -999 And OrbitalLine(2).x <> -999 Then
 
             Screen2DImmediate.Action_Begin2D()
             Screen2DImmediate.Draw_Line3D(OrbitalLine(358).x - ReferenceLocation.x, OrbitalLine(358).y - ReferenceLocation.y, OrbitalLine(358).z - ReferenceLocation.z, OrbitalLine(359).x - ReferenceLocation.x, OrbitalLine(359).y - ReferenceLocation.y, OrbitalLine(359).z - ReferenceLocation.z, LineColor)
