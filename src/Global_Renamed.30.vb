@@ -446,7 +446,7 @@ Partial Module Global_Renamed
 
 
         TimeStructure.SecondsD = TimeStructure.SecondsD + (Direction * TimerDif)
-        TimeStructure.Seconds = TimeStructure.SecondsD
+        TimeStructure.Seconds = Int(TimeStructure.SecondsD)
 
         ' Formatting the fraction with ".00" gives text like ".37" for 12.37 seconds, so character
         ' 2 is the tenths digit and character 3 the hundredths digit.
@@ -580,10 +580,12 @@ Partial Module Global_Renamed
     ''' and Hours were filled by the caller, and those are kept.
     ''' </summary>
     Public Sub Init_Timer_Structures(ByRef TimeStructure As TimeBreak)
+        Dim NegativeSpan As Boolean = TimeStructure.SecondsD < 0
+        If NegativeSpan Then TimeStructure.SecondsD = -TimeStructure.SecondsD
 
         If TimeStructure.SecondsD <> 0 Then
             'Compute everything from the total seconds
-            TimeStructure.Seconds = TimeStructure.SecondsD
+            TimeStructure.Seconds = Int(TimeStructure.SecondsD)
             TimeStructure.Minutes = 0
             TimeStructure.Hours = 0
 
@@ -595,14 +597,14 @@ Partial Module Global_Renamed
 
 
         ' For example, a SecondsD of 3725 leaves 5 seconds and counts 62 minutes, which the
-        ' rollover turns into 1 hour 2 minutes. A negative SecondsD never enters this loop, so it
-        ' stays whole in the seconds field.
+        ' rollover turns into 1 hour 2 minutes. A negative SecondsD is normalized by its size,
+        ' and its sign is restored on the total.
         Do Until TimeStructure.SecondsD < 60
 
             TimeStructure.SecondsD = TimeStructure.SecondsD - 60
             TimeStructure.Second1 = "0"
             TimeStructure.Second2 = "0"
-            TimeStructure.Seconds = TimeStructure.SecondsD
+            TimeStructure.Seconds = Int(TimeStructure.SecondsD)
             TimeStructure.Minutes = TimeStructure.Minutes + 1
 
             If TimeStructure.Minutes = 60 Then
@@ -626,6 +628,7 @@ Partial Module Global_Renamed
 
         'Calculate Total seconds from hours, minutes and seconds
         TimeStructure.SecondsTotalD = Math.Abs(TimeStructure.Hours) * 3600.0F + TimeStructure.Minutes * 60.0F + TimeStructure.SecondsD
+        If NegativeSpan Then TimeStructure.SecondsTotalD = -TimeStructure.SecondsTotalD
         TimeStructure.SecondsTotal = TimeStructure.SecondsTotalD
 
         Dim TempStr, tempstr2, tempStr3 As String
@@ -703,9 +706,9 @@ Partial Module Global_Renamed
         HPress3 = Mid(TempStr, 3, 1)
         HPress4 = Right(TempStr, 1)
 
-        ' The panel is redrawn only when the last digit differs from the previous call. Four-digit
+        ' The panel is redrawn only when the formatted value differs from the previous call. Four-digit
         ' formatting gives "0835" for 835.
-        If LastHeliumDigit <> HPress4 Then
+        If LastHeliumDigit <> TempStr Then
 
 
             RenderSurfaceHelium.StartRender()
@@ -721,7 +724,7 @@ Partial Module Global_Renamed
 
         End If
 
-        LastHeliumDigit = HPress4
+        LastHeliumDigit = TempStr
 
     End Sub
 
