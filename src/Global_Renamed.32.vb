@@ -73,6 +73,7 @@ Partial Module Global_Renamed
             P64CycleTime = P64CycleTime + TimerDif
             If P64CycleTime < 0.5 Then Exit Sub
 
+            Dim P64Elapsed As Decimal = P64CycleTime
             P64CycleTime = 0
             UseVerticalYaw = False
             Dim MSX, MSZ As Single
@@ -213,7 +214,7 @@ Partial Module Global_Renamed
             End With
             AngVelRoll.FinalAngleRequested = -9999
             AngVelPitch.FinalAngleRequested = -9999
-            P64FlightTGO = P64FlightTGO - CDec(TimerDif)
+            P64FlightTGO = P64FlightTGO - P64Elapsed
             Update_P64_Time_Structures(P64FlightTGO)
             Dim X, Y, Ystart, B, Div, ZPitchAngle As Single
             X = (PoweredLineInitialP64(P64TotalTime * 10).x - AscentState.x)
@@ -270,6 +271,8 @@ Partial Module Global_Renamed
                     Fire_Descent()
                     P63Progress = 6
 
+                Else
+                    Exit Sub
                 End If
             Else
                 Exit Sub
@@ -410,8 +413,8 @@ Partial Module Global_Renamed
             Dim GG As Decimal
             GG = P63RawDescentAccel - DSM_Accel
 
-            If P63Time.SecondsTotalD > 384 And P63RawHorizontalAccel = 0 Then
-                ' Computed once, after 384 s, as the constant deceleration that brings horizontal
+            If P63Time.SecondsTotalD >= 384 And P63RawHorizontalAccel = 0 Then
+                ' Computed once, from 384 s, as the constant deceleration that brings horizontal
                 ' speed to 520 fps over the 122 s left before 506 s. At 1520 fps this is 1000/122,
                 ' about 8.2 ft/s^2.
                 P63RawHorizontalAccel = (AscentState.HorizontalV - 520) / 122
@@ -756,6 +759,7 @@ Partial Module Global_Renamed
 
     Public Function SetCursorPosition(ByRef Window As Object, ByRef xPos As Integer, ByRef yPos As Integer) As Boolean
         Dim hwndWin As Integer
+        hwndWin = Window.Handle.ToInt32()
         Dim r As Integer, Point As Global_Renamed.POINTAPI
 
         Dim X As Integer = xPos
