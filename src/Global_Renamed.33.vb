@@ -108,7 +108,7 @@ Partial Module Global_Renamed
             Next
             LastRandomRock = NumCellsRocks * NumCellsRocks * NumPointsperCellRocks
         Else
-            LastRandomRock = x
+            LastRandomRock = x - 1
         End If
 
         'Fill the cells with random rocks
@@ -236,11 +236,9 @@ Partial Module Global_Renamed
                 ' tests pass, so y keeps its previous value.
                 If HeightL2 > HeightL1 And HeightL2 > HeightL0 Then
                     AllRocks(RockCellnum, RockCount).RockStartPosition.y = HeightL2
-                End If
-                If HeightL1 > HeightL0 Then
+                ElseIf HeightL1 > HeightL0 Then
                     AllRocks(RockCellnum, RockCount).RockStartPosition.y = HeightL1
-                End If
-                If HeightL0 > HeightL1 Then
+                ElseIf HeightL0 > HeightL1 Then
                     AllRocks(RockCellnum, RockCount).RockStartPosition.y = HeightL0
                 End If
 
