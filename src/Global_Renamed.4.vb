@@ -217,7 +217,7 @@ Partial Module Global_Renamed
             If BaseOut < 1.2! And VUp > 0 Then
                 If Not SoftDockLatch Then
                     'we need to check to see if crossing the capture threshold can take place.
-                    If VertDockAngle < 3! And HorzDockAngle < 3! Then
+                    If Abs(VertDockAngle) < 3! And Abs(HorzDockAngle) < 3! Then
                         ' Below 0.05 the up-axis closing component is cancelled instead, so a slow
                         ' approach stops short rather than latching.
                         If VUp > 0.05! Then
@@ -555,7 +555,7 @@ Err:
 
         Inner = Pitch_Rad - xSinGimYaw * Yaw_Rad / 5
 
-        Inner = -6.2831855! - Inner
+        Inner = 6.2831855! - Inner
         If Inner > 6.2831855! Then Inner -= 6.2831855!
         If Inner < 0 Then Inner += 6.2831855!
         If Middle < 0 Then Inner += 6.2831855!
@@ -609,14 +609,14 @@ Err:
         'Adjust angle direction heading to offset the conflict.
         AngleInPlane = AngleInPlane + 1.570796326794895D
         DockRadius = Vh
+        RadiusAboveMoon = CSng(AltKM) + MoonRadius
         'Compute the new rotation angle for the moon when the out of plane offset is not zero.
         If CBool(OutofPlaneOffset) Then
-            AngleOutPlane = CType(Math.ATan2(RadiusAboveMoon, CType(OutofPlaneOffset, Single)), Decimal)
+            AngleOutPlane = CType(Math.ATan2(CType(OutofPlaneOffset, Single), RadiusAboveMoon), Decimal)
         Else
             AngleOutPlane = AngleOutPlaneIn
         End If
         Ship.AngleOutPlane = AngleOutPlane
-        RadiusAboveMoon = CSng(AltKM) + MoonRadius
         Vresult = Math.MoveAroundPoint(MoonCenterofGravity, RadiusAboveMoon, CSng(AngleOutPlane + 1.570796326794895D), CSng(-AngleInPlane))
         Ship.x = Vresult.x
         Ship.y = Vresult.y
