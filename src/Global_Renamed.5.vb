@@ -47,8 +47,10 @@ Partial Module Global_Renamed
             FullFileName = MainPath & "\Help\" & Program_Name.FileName & LangExt & ".txt"
 			File_Point = FreeFile()
 			FileOpen(File_Point, FullFileName, OpenMode.Input)
+			Try
 			LineNumber = 0
-			Do 
+			Program_Name.NumLines = 0
+			Do Until EOF(File_Point)
 				LineNumber = LineNumber + 1
 				' Lines are stored from index 1, and NumLines always equals the last index
 				' written.
@@ -68,10 +70,12 @@ Partial Module Global_Renamed
 				Else
 					Program_Name.Color(LineNumber) = GRAY7
 				End If	
-			Loop Until EOF(File_Point)
+			Loop
+			Finally
 			' With no file number, FileClose closes every file opened with FileOpen, not only this
 			' one.
 			FileClose()
+			End Try
 		Else
 			Program_Name.NumLines = 0
 		End If	
