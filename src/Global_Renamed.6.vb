@@ -154,7 +154,7 @@ Partial Module Global_Renamed
                 Next i
                 JoystickAssign.Check2.Visible = True
 
-                For i = 1 To 8
+                For i = 0 To 8
                     JoystickAssign.Image1(i).Visible = False
                 Next i
 
@@ -348,7 +348,7 @@ Partial Module Global_Renamed
 	End Sub
 	
     Public Function SLD(ByRef TemDBL As Decimal) As Decimal
-        Dim ReturnVal As Decimal
+        Dim ReturnVal As Decimal = TemDBL
         If System.Math.Abs(TemDBL) < 0.00000000001 Then ReturnVal = 0
         If System.Math.Abs(TemDBL) > 10000000000.0# Then
             If TemDBL < 0 Then
