@@ -537,9 +537,9 @@ Partial Module Global_Renamed
             If AscentMode = True Then
                 MMass = AscentMassEmpty + ((fuel21) / 32)
             Else
-                ' In descent the mass reads the global Fuel, which this loop does not change. The
-                ' mass therefore stays fixed for the run while the recorded DescentFuel falls.
-                MMass = DescentMassEmpty + AscentMassEmpty + (VD2 / 32) + (Fuel / 32)
+                ' In descent the mass reads fuel21, which this loop burns down. The mass
+                ' therefore falls with the recorded DescentFuel.
+                MMass = DescentMassEmpty + AscentMassEmpty + (VD2 / 32) + (fuel21 / 32)
             End If
 
 
@@ -649,9 +649,8 @@ Partial Module Global_Renamed
             End If
             If SimState(Seg).AngleFromLandingSite < 0 Then SimState(Seg).AngleFromLandingSite = SimState(Seg).AngleFromLandingSite + 6.28318530717959D
 
-            ' This uses the module-level AngleFromLandingSite, not the value just stored in
-            ' SimState(Seg).
-            SimState(Seg).DistanceMilesFromLandingSite = (FtPerPixel * AngleFromLandingSite * MoonRadius) / 6076.116!
+            ' This uses the value just stored in SimState(Seg).
+            SimState(Seg).DistanceMilesFromLandingSite = (FtPerPixel * SimState(Seg).AngleFromLandingSite * MoonRadius) / 6076.116!
             SimState(Seg).AngleFromLandingSiteDegLong = 57.2957795130823D * SimState(Seg).AngleFromLandingSite
 
             XD = XD + xrate
