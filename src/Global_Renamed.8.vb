@@ -92,7 +92,7 @@ Partial Module Global_Renamed
         AltitudeAboveGate = CDec(StartState.Altitude - P64HighGateHeight)
 
         ' A zero target means it has not been set yet. It is then computed once, on the first step
-        ' with SegInt above 2; X2 works the same way past 384.
+        ' with SegInt above 2; X2 works the same way from 384 on.
         RadialAccelTarget = 0
         X2 = 0
 
@@ -153,7 +153,6 @@ Partial Module Global_Renamed
             If SegInt > 2 Then
 
                 If RadialAccelTarget = 0 Then
-                    FuelHelp1 = FuelHelp1 - 34 * CSng(TimeIncrement) * ThrusterLevelMoonP64
                     AltitudeAboveGate = CDec(SimState(CIncrement - 1).Altitude - P64HighGateHeight - 200)
 
                     ' This is the constant radial acceleration that takes the ship from height h
@@ -169,7 +168,7 @@ Partial Module Global_Renamed
                 ApparentAccel = CentripetalAccel - RadialA
                 RadialAccelCommand = RadialAccelTarget - ApparentAccel
 
-                If SegInt > 384 And X2 = 0 Then
+                If SegInt >= 384 And X2 = 0 Then
                     X1 = CSng(SimState(CIncrement - 1).HorizontalV)
                     H2 = 122
                     ' This constant deceleration changes the horizontal speed by X1 +
