@@ -308,7 +308,7 @@ Partial Module Global_Renamed
                 PoweredLineInitialP12(index).AngleFromLandingSite = PoweredLineInitialP12(index).AngleFromLandingSite + 6.28318530717959D
             End If
             PoweredLineInitialP12(index).AngleFromLandingSiteDegLong = CInt(57.2957795130823D * PoweredLineInitialP12(index).AngleFromLandingSite)
-            PoweredLineInitialP12(index).DistanceMilesFromLandingSite = CSng(FtPerPixel * AngleFromLandingSite) * MoonRadius / 6076.116F
+            PoweredLineInitialP12(index).DistanceMilesFromLandingSite = CSng(FtPerPixel * PoweredLineInitialP12(index).AngleFromLandingSite) * MoonRadius / 6076.116F
             If Not crossedOver Then
                 PoweredLineInitialP12(index).PitchAngle = CSng(pitchCommand * 0.0174532925199433D)
             Else
