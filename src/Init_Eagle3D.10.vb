@@ -80,7 +80,8 @@ Partial Module Init_Eagle3D
     End Sub
     Public Sub Init_Stars_and_Planets()
         ' Any error is logged and execution resumes at the next statement, so loading carries on
-        ' past a bad step. di is module level, so only the first error across all calls shows a
+        ' past a bad step; an error while reading bsb.dat ends the star list at the last good
+        ' record. di is module level, so only the first error across all calls shows a
         ' message box.
         On Error GoTo SP_Err
         StarField = Scene.CreateMeshBuilder
@@ -104,6 +105,7 @@ Partial Module Init_Eagle3D
         Dim Dist As Single
         Dim VMove As Single
         Dim HMove As Single
+        Dim LoadingStars As Boolean
         MaxStarMultiplier = StarSize * 0.1 '#56a.1.5.3
         Dist = 5000
 
@@ -117,6 +119,7 @@ Partial Module Init_Eagle3D
         MagScale = 7
         F = CShort(FreeFile())
 
+        LoadingStars = True
         FileOpen(F, MainPath & "\bsb.dat", OpenMode.Binary, OpenAccess.Read)
 
         Do While Not EOF(F)
@@ -163,6 +166,8 @@ Partial Module Init_Eagle3D
             End If
 
         Loop
+StarsLoaded:
+        LoadingStars = False
 
         ' FileClose with no arguments closes every file opened with FileOpen, not only F.
         FileClose()
@@ -229,6 +234,10 @@ SP_Err:
 
         di = di + 1
         TV8.AddToLog("Init_Stars_and_Planets Program Error" & Err.Description & "  " & Err.Number & "  Errors=" & di)
+        If LoadingStars Then
+            LoadingStars = False
+            Resume StarsLoaded
+        End If
         Resume Next
     End Sub
 
