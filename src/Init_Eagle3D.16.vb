@@ -74,7 +74,7 @@ Partial Module Init_Eagle3D
             .SetMaterial(UpgradeSupport.TVGlobals.GetMat("RCS"))
             .SetAlphaTest(False)
             .SetCollisionEnable(False)
-            .SetMeshName("RCSPlume" & i)
+            .SetMeshName("RCSPlume2b")
             .SetScale(-0.025!, 0.025!, -0.025!)
             .SetCullMode(CONST_TV_CULLING.TV_DOUBLESIDED)
             .SetLightingMode(CONST_TV_LIGHTINGMODE.TV_LIGHTING_MANAGED)
@@ -90,7 +90,7 @@ Partial Module Init_Eagle3D
             .SetMaterial(UpgradeSupport.TVGlobals.GetMat("RCS"))
             .SetAlphaTest(False)
             .SetCollisionEnable(False)
-            .SetMeshName("RCSPlume" & i)
+            .SetMeshName("RCSPlume6b")
             .SetScale(-0.025!, 0.025!, -0.025!)
             .SetCullMode(CONST_TV_CULLING.TV_DOUBLESIDED)
             .SetLightingMode(CONST_TV_LIGHTINGMODE.TV_LIGHTING_MANAGED)
@@ -106,7 +106,7 @@ Partial Module Init_Eagle3D
             .SetMaterial(UpgradeSupport.TVGlobals.GetMat("RCS"))
             .SetAlphaTest(False)
             .SetCollisionEnable(False)
-            .SetMeshName("RCSPlume" & i)
+            .SetMeshName("RCSPlume10b")
             .SetScale(-0.025!, 0.025!, -0.025!)
             .SetCullMode(CONST_TV_CULLING.TV_DOUBLESIDED)
             .SetLightingMode(CONST_TV_LIGHTINGMODE.TV_LIGHTING_MANAGED)
@@ -122,7 +122,7 @@ Partial Module Init_Eagle3D
             .SetMaterial(UpgradeSupport.TVGlobals.GetMat("RCS"))
             .SetAlphaTest(False)
             .SetCollisionEnable(False)
-            .SetMeshName("RCSPlume" & i)
+            .SetMeshName("RCSPlume14b")
             .SetScale(-0.025!, 0.025!, -0.025!)
             .SetCullMode(CONST_TV_CULLING.TV_DOUBLESIDED)
             .SetLightingMode(CONST_TV_LIGHTINGMODE.TV_LIGHTING_MANAGED)
@@ -411,9 +411,9 @@ Partial Module Init_Eagle3D
                     If UCase(Comline(Count2)) = "GEFORCE" Then
                         For Count6 = Count2 To Lencom
                             If UCase(Comline(Count6)) = "FX" Then
-                                ' Every token from FX onward is tested in turn, so the last one
-                                ' decides. With "FX 5600 ULTRA", the 5600 sets 5 and then ULTRA
-                                ' resets it to 4.
+                                ' The FX token sets the lowest setting and a known model number
+                                ' after it raises it; other words leave it. With "FX 5600 ULTRA",
+                                ' the result is 5.
                                 For Count9 = Count6 To Lencom
                                     If UCase(Comline(Count9)) = "5200" Then
                                         PixelboundSS = 4
@@ -427,7 +427,7 @@ Partial Module Init_Eagle3D
                                         PixelboundSS = 8
                                     ElseIf UCase(Comline(Count9)) = "5950" Then
                                         PixelboundSS = 9
-                                    Else
+                                    ElseIf Count9 = Count6 Then
                                         PixelboundSS = 4  'lowest setting
                                     End If
                                 Next
