@@ -447,15 +447,15 @@ Partial Module Init_Eagle3D
         MatFactory.SetDiffuse(UpgradeSupport.TVGlobals.GetMat("Matdonut"), 1, 1, 1, 1)
         MatFactory.SetAmbient(UpgradeSupport.TVGlobals.GetMat("Matdonut"), 0.2, 0.2, 0.2, 1)
 
-        ' LPDOut is created green (0.2, 1, 0.2) and LPDIn red (1, 0.2, 0.2) through the creation
-        ' arguments.
+        ' LPDOut is green (0.2, 1, 0.2) and LPDIn red (1, 0.2, 0.2) in ambient only; diffuse is 0,
+        ' so the sun does not shade them.
         MatFactory.CreateMaterialQuick(0.2, 1, 0.2, 1, "LPDOut")
-        MatFactory.SetDiffuse(UpgradeSupport.TVGlobals.GetMat("Matdonut"), 0, 0, 0, 1)
-        MatFactory.SetAmbient(UpgradeSupport.TVGlobals.GetMat("Matdonut"), 0.2, 1, 0.2, 1)
+        MatFactory.SetDiffuse(UpgradeSupport.TVGlobals.GetMat("LPDOut"), 0, 0, 0, 1)
+        MatFactory.SetAmbient(UpgradeSupport.TVGlobals.GetMat("LPDOut"), 0.2, 1, 0.2, 1)
 
         MatFactory.CreateMaterialQuick(1, 0.2, 0.2, 1, "LPDIn")
-        MatFactory.SetDiffuse(UpgradeSupport.TVGlobals.GetMat("Matdonut"), 0, 0, 0, 1)
-        MatFactory.SetAmbient(UpgradeSupport.TVGlobals.GetMat("Matdonut"), 1, 0.2, 0.2, 1)
+        MatFactory.SetDiffuse(UpgradeSupport.TVGlobals.GetMat("LPDIn"), 0, 0, 0, 1)
+        MatFactory.SetAmbient(UpgradeSupport.TVGlobals.GetMat("LPDIn"), 1, 0.2, 0.2, 1)
 
 
         MatFactory.CreateMaterialQuick(0, 0, 0, 1, "DustMat")
