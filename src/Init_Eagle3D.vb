@@ -364,6 +364,9 @@ Partial Module Init_Eagle3D
 
             ' Heights are committed here once, after the loop, rather than per sample.
             Land(0).FlushHeightChanges()
+            landbig.Destroy()
+            landmedium.Destroy()
+            landsmall.Destroy()
 
         End If
         ' One texture is stretched across the whole chunk grid of the layer.

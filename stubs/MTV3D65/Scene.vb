@@ -3,7 +3,7 @@ Imports System.Collections.Generic
 
 Namespace Global.MTV3D65
     Public Class TVScene
-        Private Shared ReadOnly Lands As New List(Of TVLandscape)
+        Friend Shared ReadOnly Lands As New List(Of TVLandscape)
 
         Public Function CreateMeshBuilder() As TVMesh
             Return New TVMesh
@@ -172,6 +172,11 @@ Namespace Global.MTV3D65
         End Sub
         Public Sub SetCollisionEnable(enable As Boolean)
             Collide = enable
+        End Sub
+        Public Sub Destroy()
+            SyncLock TVScene.Lands
+                TVScene.Lands.Remove(Me)
+            End SyncLock
         End Sub
         ' Bilinear height at a local grid point (clamped to the grid).
         Private Function LocalHeight(lx As Double, lz As Double) As Double
