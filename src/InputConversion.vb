@@ -191,9 +191,10 @@ exitchkevent:
                 Y = HeightFact * Button.Y1 + HeightFact * Button.Height / 2 - HeightFont / 2
                 Screen2DText.TextureFont_DrawText(Button.Text, X, Y, &HFF000000, FileFont12)
                 Screen2DText.Action_EndText()
-                If cursorpos = 0 Then
+                If Button.CursorPosition = 0 Then
                     HotSpotX = 0
-                Else
+                    HotSpotY = HeightFont
+                ElseIf Button.CursorPosition > 0 Then
                     ' The caret sits after the first CursorPosition characters, so its x offset is
                     ' the measured width of that prefix.
                     Screen2DText.TextureFont_GetTextSize(Left(Button.Text, Button.CursorPosition), FileFont12, HotSpotX, HotSpotY)
@@ -370,6 +371,8 @@ exitchkevent:
                 ButtonFiles(i).On_Renamed = True
                 ButtonText.Text = ButtonFiles(i).Text
                 TextBuffer = ButtonFiles(i).Text
+                cursorpos = Len(TextBuffer)
+                ButtonText.CursorPosition = cursorpos
                 ButtonText.On_Renamed = False
                 ButtonFiles(i).Clicked = False
             Else
@@ -658,6 +661,8 @@ exitchkevent:
             ' 15 at 650.
             ButtonFiles(k).Y1 = 200 + k * 30
             ButtonFiles(k).TextEnter = True
+            ' Stored names are not edited, so they get no caret.
+            ButtonFiles(k).CursorPosition = -1
         Next k
 
 
