@@ -751,7 +751,7 @@ Module LanguageStrings
         Get_Language_String("AstrRockGraphicMoreCrude", AstrRockGraphicMoreCrude, "Rock Graphic, More Crude")
         Get_Language_String("AstrRockGraphicMix", AstrRockGraphicMix, "Rock Graphic, Mix")
         Get_Language_String("AstrRockGraphicMoreReal ", AstrRockGraphicMoreReal, "Rock Graphic, More Real")
-        Get_Language_String("AstrRockGraphicMostlyReal", AstrRockGraphicMostlyReal, "Rock Graphic, More Real")
+        Get_Language_String("AstrRockGraphicMostlyReal", AstrRockGraphicMostlyReal, "Rock Graphic, Mostly Real")
         Get_Language_String("AstrRockDensityVeryLight", AstrRockDensityVeryLight, "Rock Density, Very Light")
         Get_Language_String("AstrRockDensityLight", AstrRockDensityLight, "Rock Density, Light")
         Get_Language_String("AstrRockDensityMedium", AstrRockDensityMedium, "Rock Density, Medium")
