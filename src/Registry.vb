@@ -34,11 +34,11 @@ Module Registry
 
     Private Const KEY_ALL_ACCESS As Boolean = True
 
-    Private Const KEY_READ As Boolean = True
+    Private Const KEY_READ As Integer = (STANDARD_RIGHTS_READ Or KEY_QUERY_VALUE Or KEY_ENUMERATE_SUB_KEYS Or KEY_NOTIFY) And (Not SYNCHRONIZE)
 
     Private Const KEY_EXECUTE As Boolean = True
 
-    Private Const KEY_WRITE As Boolean = True
+    Private Const KEY_WRITE As Integer = (STANDARD_RIGHTS_WRITE Or KEY_SET_VALUE Or KEY_CREATE_SUB_KEY) And (Not SYNCHRONIZE)
 
     Private Declare Function RegOpenKeyEx Lib "advapi32.dll" Alias "RegOpenKeyExA" (ByVal hKey As Integer, ByVal lpSubKey As String, ByVal ulOptions As Integer, ByVal samDesired As Integer, ByRef phkResult As Integer) As Integer
     Private Declare Function RegCloseKey Lib "advapi32.dll" (ByVal hKey As Integer) As Integer
@@ -147,7 +147,7 @@ Module Registry
 
                 ' lDataBufferSize now holds the bytes written. A trailing nul is dropped, e.g.
                 ' "abc" reports 4 and keeps 3.
-                If Asc(Mid(strBuffer, lDataBufferSize, 1)) = 0 Then
+                If lDataBufferSize > 0 AndAlso Asc(Mid(strBuffer, lDataBufferSize, 1)) = 0 Then
                     strBuffer = Left(strBuffer, lDataBufferSize - 1)
                 Else
                     strBuffer = Left(strBuffer, lDataBufferSize)
@@ -220,8 +220,8 @@ Module Registry
                     sTmp = ""
                     ' Little-endian, lowest byte first: 300 becomes 44, 1, 0, 0.
                     For StartChar = 0 To 3
-                        sTmp = sTmp & Chr(Temp Mod 256)
-                        Temp = Temp \ 256
+                        sTmp = sTmp & Chr(Temp And &HFF)
+                        Temp = Temp >> 8
                     Next
             End Select
 
