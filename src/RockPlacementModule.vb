@@ -455,7 +455,7 @@ Module RockPlacementModule
 
 
                 If NR < NumRocks And NR > 0 Then
-                    For i = NR To NumRocks
+                    For i = NR + 1 To NumRocks
                         RocksEnable(i) = False
                     Next
                 End If
