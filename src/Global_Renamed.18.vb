@@ -290,7 +290,7 @@ Partial Module Global_Renamed
                     ' throttle clamped to 1. It rises steeply at low throttle. For example, t =
                     ' 0.5 with EngineVolume 100 gives 20 + 0.856 * 80 ≈ 88.
                     NewVolume = CInt(20 + (1 - (1 - EngineLooptemp) ^ 2.8) * (EngineVolume - 20))
-                    SndDPSEngine.Volume = Set_Volume(NewVolume)
+                    SndDPSEngine.Volume = Set_Volume(MasterVolume * NewVolume / 100)
                     Start_Play(SndDPSEngine)
                 Else
                     SndDPSEngine.StopAudio()

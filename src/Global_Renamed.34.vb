@@ -101,7 +101,7 @@ Partial Module Global_Renamed
 
         ' Unlike stopFlying_Theme, this does not check Soundit, so FlyingThemeWav must already
         ' exist when this is called.
-        FlyingThemeWav.Volume = Set_Volume(MusicVolume)
+        FlyingThemeWav.Volume = Set_Volume(MasterVolume * MusicVolume / 100)
         FlyingThemeWav.PlayAudio()
 
     End Sub

@@ -32,10 +32,10 @@ Partial Module Init_Eagle3D
         ' looked up in General Sounds.
         If L > 0 Then
             Load_a_AudioClass(FlyingThemeWav, SndFlyingThemeName)
-            FlyingThemeWav.Volume = Set_Volume(MusicVolume)
+            FlyingThemeWav.Volume = Set_Volume(MasterVolume * MusicVolume / 100)
         Else
             Load_a_AudioClass(FlyingThemeWav, GeneralPath + SndFlyingThemeName)
-            FlyingThemeWav.Volume = Set_Volume(MusicVolume)
+            FlyingThemeWav.Volume = Set_Volume(MasterVolume * MusicVolume / 100)
         End If
         ' The theme starts as soon as it loads, so music plays while the remaining sounds load.
         If SoundIt Then
@@ -140,7 +140,7 @@ Partial Module Init_Eagle3D
         End If
         ' Only the RCS sound gets its own volume here. The other general sounds keep whatever
         ' volume they loaded with.
-        SndRCS.Volume = Set_Volume(RCSVolume)
+        SndRCS.Volume = Set_Volume(MasterVolume * RCSVolume / 100)
     End Sub
 
     Sub Init_Cursor_Pointer()

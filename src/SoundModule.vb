@@ -229,9 +229,9 @@ ErrorHandler:
         Vave = CSng(Vin / 100)
         Vmax = CSng(MasterVolume / 100)
         ' V3 stays in 0.1 to 1, so AmplitudeRatio is 1 to 10, its log is 0 to 1, and Vout runs
-        ' from -10000 (quietest) to 0 (full). For example, Vin 50 and MasterVolume 100 give V3
+        ' from -10000 (quietest) to 0 (full). For example, Vin 50 gives V3
         ' 0.55, Vdb about 0.26 and Vout about -2596.
-        V3 = CSng(0.1 + 0.9 * (Vave * Vmax))
+        V3 = CSng(0.1 + 0.9 * Vave)
         If V3 < 0.1 Then V3 = 0.1
         If V3 > 1 Then V3 = 1
         ' compute the decibels below max volume

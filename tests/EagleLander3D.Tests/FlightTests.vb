@@ -175,7 +175,7 @@ Public Class FlightTests
                        If calledAt < 0 AndAlso AltitudeCall(1).Played Then
                            calledAt = AltitudeF
                            engine = CInt(20 + (1 - (1 - PThrust) ^ 2.8) * (EngineVolume - 20))
-                           Assert.Equal(Set_Volume(engine), SndDPSEngine.Volume)
+                           Assert.Equal(Set_Volume(MasterVolume * engine / 100), SndDPSEngine.Volume)
                            Assert.Equal(2000, Forms.Main_Display.TimerTalk(9).Interval)
                        End If
                        Return AltitudeF < 280
@@ -186,6 +186,6 @@ Public Class FlightTests
         End Try
         Assert.InRange(calledAt, 294, 306)
         Assert.False(fuelCalled, "the 60 s fuel call played with 8 % of fuel")
-        Assert.Equal(-4881, SndAlt(1).Volume)
+        Assert.Equal(-2596, SndAlt(1).Volume)
     End Sub
 End Class
