@@ -30,9 +30,9 @@ Friend Class clsInputSlider
         mvarSliderY1 = Y1 * HeightFact
         mvarSliderX2 = X2 * WidthFact
         mvarSliderY2 = Y2 * HeightFact
-        ' Pixels per unit of value between the two corners; a 500 pixel span over 0 to 100 gives 5
+        ' Pixels per unit of value across the track's width; a 500 pixel span over 0 to 100 gives 5
         ' pixels per unit. HighValue must differ from LowValue.
-        mvarScale = Global_Renamed.Math.GetDistance2D(mvarSliderX1, mvarSliderY1, mvarSliderX2, mvarSliderY2) / (mvarHighValue - mvarLowValue)
+        mvarScale = (mvarSliderX2 - mvarSliderX1) / (mvarHighValue - mvarLowValue)
         ' The click is read before drawing, so the thumb is drawn at the new value in this frame.
         IsClicked()
         TV2DImm.Draw_FilledBox(mvarSliderX1, mvarSliderY1, mvarSliderX2, mvarSliderY2, mvarMiddleColor)
