@@ -36,6 +36,7 @@ Public Class ScoreTests
         FileClose(1)
         Forms.PilotList = Nothing
         Init_Eagle3D.Load_PilotList()
+        Forms.DriverDialog.Show() ' an earlier test may have left it hidden; a hidden button does not click
         Forms.DriverDialog.Command8.PerformClick()
         Dim list = Forms.PilotList
         Assert.True(list.Visible)
