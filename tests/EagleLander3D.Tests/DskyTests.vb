@@ -78,13 +78,31 @@ Public Class DskyTests
     End Sub
 
     <Fact>
-    Public Sub V25_loads_the_mission_clock_register_by_register()
-        Assert.Equal(5, Run(AddressOf Key,
+    Public Sub V25_loads_the_mission_clock_register_by_register_and_digits_without_a_sign_are_octal()
+        Assert.Equal(9, Run(AddressOf Key,
             "V25N36E", Function() DSKY.DSKY_Key_Reg1_Mode,
             "+00012E", Function() DSKY.DSKY_Key_Reg2_Mode,
             "+00034E", Function() DSKY.DSKY_Key_Reg3_Mode,
             "+00000E", Function() MissionTime.Hours = 12 AndAlso MissionTime.Minutes = 34,
-            "V16N36E", Function() R1DSKY_String = "p00012" AndAlso R2DSKY_String = "p00034"))
+            "V16N36E", Function() R1DSKY_String = "p00012" AndAlso R2DSKY_String = "p00034",
+            "V25N36E", Function() DSKY.DSKY_Key_Reg1_Mode,
+            "00012E", Function() DSKY.DSKY_Key_Reg2_Mode,
+            "00034E", Function() DSKY.DSKY_Key_Reg3_Mode,
+            "00000E", Function() MissionTime.Hours = 10 AndAlso MissionTime.Minutes = 28))
+    End Sub
+
+    ' The clock shown by noun 65 and a span from Time_Subtract, as the ignition countdown is built.
+    <Fact>
+    Public Sub Timers_show_whole_seconds_and_a_negative_span_in_minutes_and_seconds()
+        Dim clock As New TimeBreak, ignition As New TimeBreak, now As New TimeBreak
+        TimerDif = 12.6D
+        Update_Time_Structures(clock, 1)
+        Assert.Equal("126", clock.Second2 & clock.Second1 & clock.SecondH2)
+        ignition.SecondsD = 10 : Init_Timer_Structures(ignition)
+        now.SecondsD = 135.3D : Init_Timer_Structures(now)
+        Dim toGo = Time_Subtract(ignition, now)
+        Assert.Equal("m02b05", toGo.Hour4 & toGo.Minute2 & toGo.Minute1 & "b" & toGo.Second2 & toGo.Second1)
+        Assert.Equal(-125.3D, toGo.SecondsTotalD)
     End Sub
 
     <Fact>

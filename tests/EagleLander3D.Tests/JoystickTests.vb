@@ -22,7 +22,7 @@ Public Class JoystickTests
 
     Private Sub CleanUp()
         DI.Device.VirtualState.X = 5000 : DI.Device.VirtualState.Rx = 5000
-        Array.Clear(DI.Device.VirtualState.Buttons, 0, 32)
+        Array.Clear(DI.Device.VirtualState.Buttons, 0, 32) : DI.Device.VirtualState.PointOfView = Nothing
         Forms.DriverDialog.Option_KeyBoard.Checked = True
         ' Back to the default assignments, shown in the dialog's rows as a flight's start does.
         File.Delete(Global_Renamed.AppDataPath & "/JoyAssign.ini")
@@ -33,11 +33,13 @@ Public Class JoystickTests
     <Fact>
     Public Sub The_test_screen_shows_the_controller_and_assignments_live_and_its_box_ends_it()
         StartProgram()
-        Dim f = Forms.JoystickAssign, rollRow, bar, listed As Integer, pressed As Drawing.Color
+        Dim f = Forms.JoystickAssign, rollRow, bar, listed As Integer, pressed As Drawing.Color, hat As Boolean
         KeyStage_Toggle.JoyNum = 1 : KeyStage_Toggle.JoyButton = 3
         OpenDialog(Sub(n)
                        DI.Device.VirtualState.X = 10000 : DI.Device.VirtualState.Buttons(3) = 128
+                       DI.Device.VirtualState.PointOfView = {If(n < 3, -1, 9000), -1, -1, -1} ' centred, then right
                        If n < 5 Then Return
+                       hat = f.Image1(3).Visible AndAlso Not f.Image1(0).Visible
                        rollRow = f.Combo2(JoyRoll.Axis).SelectedIndex
                        bar = f.Picture5(0).Width - f.Picture6(0).Width
                        pressed = f.Option2(3).BackColor : listed = f.List2.SelectedIndex
@@ -49,6 +51,7 @@ Public Class JoystickTests
         Assert.Equal(0, bar) ' X full over shows a full bar
         Assert.Equal(Drawing.Color.Red, pressed)
         Assert.Equal(99, listed) ' the pressed button's function, Stage Toggle
+        Assert.True(hat, "the hat's direction shows without the centre image")
         Assert.False(f.Visible Or f.IsDisposed)
     End Sub
 

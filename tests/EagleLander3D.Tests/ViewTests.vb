@@ -150,12 +150,16 @@ Public Class ViewTests
 
     <Fact>
     Public Sub Menu_sliders_and_boxes_follow_the_mouse_and_the_quit_box_continues_or_quits()
-        Dim fps As Boolean, boxShown, resumed As Boolean, altitude As Single
+        Dim fps As Boolean, boxShown, resumed As Boolean, altitude As Single, full As Integer
         Steps(Sub()
                   Press(JoystickData.KeyShowMenu)
                   fps = G.DisplayFPSB
               End Sub,
-              Sub() Click(90, 560),
+              Sub() Click(240, 560),
+              Sub()
+                  full = G.MasterVolume
+                  Click(90, 560)
+              End Sub,
               Sub() Click(30, 1125),
               Sub() Click(140, 170),
               Sub()
@@ -177,6 +181,7 @@ Public Class ViewTests
               Nothing)
         Assert.True(boxShown, "quit box from the menu and from Escape")
         Assert.True(resumed, "Continue resumes the flight")
+        Assert.Equal(100, full) ' the slider's right end
         Assert.Equal(25, G.MasterVolume)
         Assert.NotEqual(fps, G.DisplayFPSB)
         Assert.Contains("MasterVolume=25", File.ReadAllText(G.AppDataPath & "/Eagle.ini"))
