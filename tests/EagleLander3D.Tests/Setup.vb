@@ -27,9 +27,11 @@ Friend Module TestSetup
     Public Sub Fly(ByVal stepFn As Func(Of Boolean), Optional ByVal seconds As Integer = 60)
         StartProgram()
         Dim t As New Timer With {.Interval = 50}
-        Dim clock = Stopwatch.StartNew()
+        Dim clock = Stopwatch.StartNew(), running = False
         AddHandler t.Tick, Sub()
-                               If stepFn() OrElse clock.Elapsed.TotalSeconds > seconds Then
+                               ' Until the main loop runs, the flags are still those of the last flight.
+                               running = running OrElse EagleLander3D.Global_Renamed.DoLoop
+                               If running AndAlso stepFn() OrElse clock.Elapsed.TotalSeconds > seconds Then
                                    t.Stop()
                                    EagleLander3D.Global_Renamed.DoLoop = False
                                End If
