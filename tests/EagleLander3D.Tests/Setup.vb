@@ -23,16 +23,17 @@ Friend Module TestSetup
     End Sub
 
     ' Presses Start and runs the flight loop; step is called every 50 ms until it returns True
-    ' (or the time is up), then the loop is ended and the call returns.
+    ' (or the time is up), then the loop is ended, also one the program starts again, and the call
+    ' returns.
     Public Sub Fly(ByVal stepFn As Func(Of Boolean), Optional ByVal seconds As Integer = 60)
         StartProgram()
         Dim t As New Timer With {.Interval = 50}
-        Dim clock = Stopwatch.StartNew(), running = False
+        Dim clock = Stopwatch.StartNew(), running = False, finished = False
         AddHandler t.Tick, Sub()
                                ' Until the main loop runs, the flags are still those of the last flight.
                                running = running OrElse EagleLander3D.Global_Renamed.DoLoop
-                               If running AndAlso stepFn() OrElse clock.Elapsed.TotalSeconds > seconds Then
-                                   t.Stop()
+                               If finished OrElse running AndAlso stepFn() OrElse clock.Elapsed.TotalSeconds > seconds Then
+                                   finished = True
                                    EagleLander3D.Global_Renamed.DoLoop = False
                                End If
                            End Sub
@@ -43,10 +44,11 @@ Friend Module TestSetup
         Forms.DriverDialog.Show()
         Forms.DriverDialog.Command2.PerformClick()
         ' The flight may go on from the message loop (a restart runs from Timer_Test_Exit).
-        Do While t.Enabled
+        Do Until finished
             Application.DoEvents()
             Threading.Thread.Sleep(1)
         Loop
+        t.Stop()
     End Sub
 
     ' Flies until done: the intro is left and the flight started by their keys.
