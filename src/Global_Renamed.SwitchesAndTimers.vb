@@ -694,7 +694,7 @@ Partial Module Global_Renamed
 
     End Function
 
-    Dim LastHeliumDigit As String
+    Dim LastHeliumText As String
 
     Public Sub Display_Helium_Pressure()
         Dim TempStr, HPress1, HPress2, HPress3, HPress4 As String
@@ -708,7 +708,7 @@ Partial Module Global_Renamed
 
         ' The panel is redrawn only when the formatted value differs from the previous call. Four-digit
         ' formatting gives "0835" for 835.
-        If LastHeliumDigit <> TempStr Then
+        If LastHeliumText <> TempStr Then
 
 
             RenderSurfaceHelium.StartRender()
@@ -724,7 +724,7 @@ Partial Module Global_Renamed
 
         End If
 
-        LastHeliumDigit = TempStr
+        LastHeliumText = TempStr
 
     End Sub
 
