@@ -223,11 +223,10 @@ ErrorHandler:
     End Sub
 
     Public Function Set_Volume(ByRef Vin As Integer) As Integer
-        Dim Vave As Single, Vmax As Single, V3 As Single
+        Dim Vave As Single, V3 As Single
         Dim Vdb As Single, Vout As Integer
         ' normalize average volume
         Vave = CSng(Vin / 100)
-        Vmax = CSng(MasterVolume / 100)
         ' V3 stays in 0.1 to 1, so AmplitudeRatio is 1 to 10, its log is 0 to 1, and Vout runs
         ' from -10000 (quietest) to 0 (full). For example, Vin 50 gives V3
         ' 0.55, Vdb about 0.26 and Vout about -2596.
