@@ -12,7 +12,7 @@ Partial Module Init_Eagle3D
         Dim TQ As Single
 
         TQ = TextureQuality
-        If TQ = 0.25 Then TQ = 0.5 '#56a.1.5.3
+        If TQ = 0.25 Then TQ = 0.5
         ' These are exact matches on a Single. Any TextureQuality other than 0.25, 0.5 or 0.75
         ' takes full size. For 0.25 to 0.75 the alpha surfaces are halved, so 512 * 0.5 gives 256
         ' x 256.
@@ -106,7 +106,7 @@ Partial Module Init_Eagle3D
         Dim VMove As Single
         Dim HMove As Single
         Dim LoadingStars As Boolean
-        MaxStarMultiplier = StarSize * 0.1 '#56a.1.5.3
+        MaxStarMultiplier = StarSize * 0.1
         Dist = 5000
 
         StarMesh = Scene.CreateBillboard(TVGlobals.GetTex("Star"), 0, 0, 0, 8, 8)
@@ -370,7 +370,7 @@ SP_Err:
     End Function
     Function Determine_RenderSurface_Size_Flash() As Integer
         'Because the texture quality is not currently involved in the render surfaces.  We need to multiply this by TextureQuality
-        '#56a.1.5.3 We adjust the quality if ever Texture is in the 100% zone.
+        'We adjust the quality if ever Texture is in the 100% zone.
         Dim TextureReduction As Single
         Dim ResolutionX As Integer 'This should be longest edge of the resolution
         If FullScreen Then
