@@ -709,16 +709,16 @@ Partial Module Global_Renamed
                         ' VelocityY -4 gives 0.6, and -9.5 gives 0.05, which is raised to 0.1.
                         HorzDampFact = (10.0! + CSng(VelocityY)) / 10.0!
                         If HorzDampFact < 0.1! Then HorzDampFact = 0.1!
-                        Dim Zzz As Single
-                        Dim Zzz2 As Single
+                        Dim ContactVelocityDamp As Single
+                        Dim ContactRateDamp As Single
                         Dim PadOff As Single
                         Dim AccelRotSide As Single
 
                         ' These per-frame multipliers depend on the frame rate, so a lower frame
                         ' rate damps harder each frame. For example, at 60 FPS with HorzDampFact
-                        ' 0.6, Zzz = 0.983 * 0.6 - 0.1 ≈ 0.49 and Zzz2 ≈ 0.883.
-                        Zzz = (1 - (1 / publicFPS)) * HorzDampFact - 0.1
-                        Zzz2 = 1 - (1 / publicFPS) - 0.1
+                        ' 0.6, ContactVelocityDamp = 0.983 * 0.6 - 0.1 ≈ 0.49 and ContactRateDamp ≈ 0.883.
+                        ContactVelocityDamp = (1 - (1 / publicFPS)) * HorzDampFact - 0.1
+                        ContactRateDamp = 1 - (1 / publicFPS) - 0.1
                         For VertsLoop = 0 To 3
                             'Determine distance above ground that each of the pads is
 
@@ -751,7 +751,7 @@ Partial Module Global_Renamed
                                 If CSng(VelocityX) < 0 Then VelocityX = 0
                                 VelocityZ = CDec(CSng(VelocityZ) - (5 / publicFPS))
                                 If CSng(VelocityZ) < 0 Then VelocityZ = 0
-                                AngVelYaw.AngVel = Zzz2 * AngVelYaw.AngVel
+                                AngVelYaw.AngVel = ContactRateDamp * AngVelYaw.AngVel
                                 Dim ds As Single
                                 ds = VertexAlt(VertsLoop)
                                 ' Leg compression is capped at 1.1, so a pad mesh never moves more
@@ -776,7 +776,7 @@ Partial Module Global_Renamed
                                             ' For example, level pads with VelocityY = -3 give
                                             ' -0.175. If the opposite pad is deeper than -1.1, the
                                             ' rate is doubled with the opposite sign. Otherwise
-                                            ' the roll rate just decays by Zzz2.
+                                            ' the roll rate just decays by ContactRateDamp.
                                             If VertexAlt(2) > 0 Then
                                                 AccelRotSide = Verts(2).y - Verts(0).y
                                                 DummyAlpha = Abs(Atan(AccelRotSide / 12))
@@ -790,7 +790,7 @@ Partial Module Global_Renamed
                                                 DummyVertVelocity = CDec(0.7 * CSng(DummyVerticalVelocity) / 12.0!)
                                                 AngVelRoll.AngVel = CSng(-DummyVertVelocity * 2)
                                             Else
-                                                AngVelRoll.AngVel = AngVelRoll.AngVel * Zzz2
+                                                AngVelRoll.AngVel = AngVelRoll.AngVel * ContactRateDamp
                                             End If
                                         Case 2
                                             LMDescentP2.SetPosition(0.0!, -ds, -ds * PadOffset)
@@ -807,7 +807,7 @@ Partial Module Global_Renamed
                                                 DummyVertVelocity = CDec(0.7 * CSng(DummyVerticalVelocity) / 12.0!)
                                                 AngVelRoll.AngVel = CSng(DummyVertVelocity * 2)
                                             Else
-                                                AngVelRoll.AngVel = AngVelRoll.AngVel * Zzz2
+                                                AngVelRoll.AngVel = AngVelRoll.AngVel * ContactRateDamp
                                             End If
                                         Case 1
                                             LMDescentP1.SetPosition(-ds * PadOffset, -ds, 0.0!)
@@ -824,7 +824,7 @@ Partial Module Global_Renamed
                                                 DummyVertVelocity = CDec(0.7 * CSng(DummyVerticalVelocity) / 12.0!)
                                                 AngVelPitch.AngVel = CSng(-DummyVertVelocity * 2)
                                             Else
-                                                AngVelPitch.AngVel = AngVelPitch.AngVel * Zzz2
+                                                AngVelPitch.AngVel = AngVelPitch.AngVel * ContactRateDamp
                                             End If
                                         Case 3
                                             LMDescentP3.SetPosition(ds * PadOffset, -ds, 0.0!)
@@ -841,7 +841,7 @@ Partial Module Global_Renamed
                                                 DummyVertVelocity = CDec(0.7 * CSng(DummyVerticalVelocity) / 12.0!)
                                                 AngVelPitch.AngVel = CSng(DummyVertVelocity * 2)
                                             Else
-                                                AngVelPitch.AngVel = AngVelPitch.AngVel * Zzz2
+                                                AngVelPitch.AngVel = AngVelPitch.AngVel * ContactRateDamp
                                             End If
                                     End Select
                                     PadTouch(VertsLoop) = True
@@ -858,14 +858,14 @@ Partial Module Global_Renamed
                         ''THEN FREEZE ROLL AND PITCH CHANGES AND DEVELOP HOVER
 
                         If PadTouch(0) = True And PadTouch(2) = True Then
-                            VelocityY = CDec(CSng(VelocityY) * Zzz)
-                            AngVelRoll.AngVel = Zzz2 * AngVelRoll.AngVel
+                            VelocityY = CDec(CSng(VelocityY) * ContactVelocityDamp)
+                            AngVelRoll.AngVel = ContactRateDamp * AngVelRoll.AngVel
 
 
                             If PadTouch(1) = True And PadTouch(3) = True Then
                                 AngVelPitch.AngVel = 0.0!
                                 AngVelRoll.AngVel = 0.0!
-                                VelocityY = CDec(CSng(VelocityY) * Zzz)
+                                VelocityY = CDec(CSng(VelocityY) * ContactVelocityDamp)
                                 If VelocityY < 0.1 Then
                                     Landed = True
                                     DescentStationary = True
@@ -876,19 +876,19 @@ Partial Module Global_Renamed
                             'THEN FREEZE THEIR PITCH CHANGES AND DEVELOP HOVER
                         End If
                         ' This is the pitch-pair mirror of the block above. When all four pads are
-                        ' down, both blocks run, so VelocityY is multiplied by Zzz up to four
+                        ' down, both blocks run, so VelocityY is multiplied by ContactVelocityDamp up to four
                         ' times in one frame.
                         If PadTouch(1) = True And PadTouch(3) = True Then
 
-                            VelocityY = CDec(CSng(VelocityY) * Zzz)
-                            AngVelPitch.AngVel = Zzz2 * AngVelPitch.AngVel
+                            VelocityY = CDec(CSng(VelocityY) * ContactVelocityDamp)
+                            AngVelPitch.AngVel = ContactRateDamp * AngVelPitch.AngVel
                             'If ALL 4 PADS ARE INDEPENDENTLY ON THE SURFACE
                             '                             ENGINE DOES ITS JOB
                             If PadTouch(0) = True And PadTouch(2) = True Then
 
                                 AngVelRoll.AngVel = 0.0!
                                 AngVelPitch.AngVel = 0.0!
-                                VelocityY = CDec(CSng(VelocityY) * Zzz)
+                                VelocityY = CDec(CSng(VelocityY) * ContactVelocityDamp)
                                 If VelocityY < 0.1 Then
                                     Landed = True
                                     DescentStationary = True
@@ -906,12 +906,12 @@ Partial Module Global_Renamed
                     ' the BoulderOffset used in the contact test.
                     If Landed = True And LNDDone = False Then
                         LNDDone = True
-                        Dim heee As Single
+                        Dim PadGroundHeight As Single
                         For VertsLoop = 0 To 3
 
-                            heee = Land(CLand).GetHeight(Verts(VertsLoop).x, Verts(VertsLoop).z)
+                            PadGroundHeight = Land(CLand).GetHeight(Verts(VertsLoop).x, Verts(VertsLoop).z)
                             Dim VAlt As Single
-                            VAlt = Verts(VertsLoop).y - heee
+                            VAlt = Verts(VertsLoop).y - PadGroundHeight
 
                             If VAlt < 0 Then
                                 Select Case VertsLoop
