@@ -152,28 +152,11 @@ Partial Module Global_Renamed
         Dim SinRollAngle As Decimal
         RollError = -Difference_of_two_Angles(AngVelRoll.FinalAngleRequested, AngVelRoll.Angle)
         PitchError = Difference_of_two_Angles(AngVelPitch.FinalAngleRequested, AngVelPitch.Angle)
-        Dim WorldYawAngleError As Single
         Dim RollAngle As Decimal
         YawError = AngVelYaw.FinalAngleRequested
-        WorldYawAngleError = YawError
         RollAngle = CDec(AngVelRoll.Angle)
         SinRollAngle = System.Math.Sin(RollAngle)
         CosRollAngle = System.Math.Cos(RollAngle)
-        AngVelRoll.RelativeAngleRequested = RollError
-        ' Pitch and yaw errors are rotated by the current roll angle. At a roll of 90 degrees the
-        ' pitch request becomes minus the yaw error and the yaw request becomes the pitch error.
-        AngVelPitch.RelativeAngleRequested = PitchError * CosRollAngle - WorldYawAngleError * SinRollAngle
-        AngVelYaw.RelativeAngleRequested = PitchError * SinRollAngle + WorldYawAngleError * CosRollAngle
-
-        AngVelRoll.AError = 0.5 + 0.5 * AngVelRoll.RelativeAngleRequested
-        If (AngVelRoll.AError > 0.65) Then AngVelRoll.AError = 0.65
-        If (AngVelRoll.AError < 0.35) Then AngVelRoll.AError = 0.35
-        AngVelPitch.AError = 0.5 + 0.5 * AngVelPitch.RelativeAngleRequested
-        If (AngVelPitch.AError > 0.65) Then AngVelPitch.AError = 0.65
-        If (AngVelPitch.AError < 0.35) Then AngVelPitch.AError = 0.35
-        AngVelYaw.AError = 0.5 + 0.5 * AngVelYaw.RelativeAngleRequested
-        If (AngVelYaw.AError > 0.65) Then AngVelYaw.AError = 0.65
-        If (AngVelYaw.AError < 0.35) Then AngVelYaw.AError = 0.35
         If (Switch_PGNS.SwitchOn = 1) Then
             ' -9999 marks an axis with no attitude hold; only held axes override the errors
             ' computed above.
@@ -186,19 +169,22 @@ Partial Module Global_Renamed
             If (AngVelYaw.AngleAttitudeHold <> -9999) Then
                 YawError = AngVelYaw.AngleAttitudeHold
             End If
-            AngVelRoll.RelativeAngleRequested = RollError
-            AngVelPitch.RelativeAngleRequested = PitchError * CosRollAngle - YawError * SinRollAngle
-            AngVelYaw.RelativeAngleRequested = PitchError * SinRollAngle + YawError * CosRollAngle
-            AngVelRoll.AError = 0.5 + 0.5 * AngVelRoll.RelativeAngleRequested
-            If (AngVelRoll.AError > 0.65) Then AngVelRoll.AError = 0.65
-            If (AngVelRoll.AError < 0.35) Then AngVelRoll.AError = 0.35
-            AngVelPitch.AError = 0.5 + 0.5 * AngVelPitch.RelativeAngleRequested
-            If (AngVelPitch.AError > 0.65) Then AngVelPitch.AError = 0.65
-            If (AngVelPitch.AError < 0.35) Then AngVelPitch.AError = 0.35
-            AngVelYaw.AError = 0.5 + 0.5 * AngVelYaw.RelativeAngleRequested
-            If (AngVelYaw.AError > 0.65) Then AngVelYaw.AError = 0.65
-            If (AngVelYaw.AError < 0.35) Then AngVelYaw.AError = 0.35
         End If
+        AngVelRoll.RelativeAngleRequested = RollError
+        ' Pitch and yaw errors are rotated by the current roll angle. At a roll of 90 degrees the
+        ' pitch request becomes minus the yaw error and the yaw request becomes the pitch error.
+        AngVelPitch.RelativeAngleRequested = PitchError * CosRollAngle - YawError * SinRollAngle
+        AngVelYaw.RelativeAngleRequested = PitchError * SinRollAngle + YawError * CosRollAngle
+
+        AngVelRoll.AError = 0.5 + 0.5 * AngVelRoll.RelativeAngleRequested
+        If (AngVelRoll.AError > 0.65) Then AngVelRoll.AError = 0.65
+        If (AngVelRoll.AError < 0.35) Then AngVelRoll.AError = 0.35
+        AngVelPitch.AError = 0.5 + 0.5 * AngVelPitch.RelativeAngleRequested
+        If (AngVelPitch.AError > 0.65) Then AngVelPitch.AError = 0.65
+        If (AngVelPitch.AError < 0.35) Then AngVelPitch.AError = 0.35
+        AngVelYaw.AError = 0.5 + 0.5 * AngVelYaw.RelativeAngleRequested
+        If (AngVelYaw.AError > 0.65) Then AngVelYaw.AError = 0.65
+        If (AngVelYaw.AError < 0.35) Then AngVelYaw.AError = 0.35
     End Sub
 
     Public Sub RCS_Calculate_Angle_Requested()
