@@ -51,10 +51,12 @@ Friend Module TestSetup
         t.Stop()
     End Sub
 
-    ' Flies until done: the intro is left and the flight started by their keys.
+    ' Flies until done: the intro is left and the flight started by their keys. Between flights (a
+    ' replay or a new start being built) no key is pressed: the new loop would take it.
     Public Sub FlyUntil(ByVal done As Func(Of Boolean), Optional ByVal seconds As Integer = 60)
         Fly(Function()
-                If EagleLander3D.Global_Renamed.IntroScreen Then
+                If Not EagleLander3D.Global_Renamed.DoLoop Then
+                ElseIf EagleLander3D.Global_Renamed.IntroScreen Then
                     Press(EagleLander3D.JoystickData.KeyExitIntro)
                 ElseIf Not EagleLander3D.Global_Renamed.StartFlying Then
                     Press(EagleLander3D.JoystickData.KeyStart)
