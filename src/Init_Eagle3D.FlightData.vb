@@ -50,10 +50,10 @@ Partial Module Init_Eagle3D
         CPos = INI.GetPrivateProfileString(ItemList, "YawRCS", "2", DataBuffer, BufferMax, FilePath)
         Switch_YawMode.SwitchOn = Val(Microsoft.VisualBasic.Left(DataBuffer, CPos))
         Switch_YawMode.ToggleName = "Yaw Mode"
-        CPos = INI.GetPrivateProfileString(ItemList, "PitchRCS", "2", DataBuffer, BufferMax, FilePath)
+        CPos = INI.GetPrivateProfileString(ItemList, "RollRCS", "2", DataBuffer, BufferMax, FilePath)
         Switch_RollMode.SwitchOn = Val(Microsoft.VisualBasic.Left(DataBuffer, CPos))
         Switch_RollMode.ToggleName = "Roll Mode"
-        CPos = INI.GetPrivateProfileString(ItemList, "RollRCS", "2", DataBuffer, BufferMax, FilePath)
+        CPos = INI.GetPrivateProfileString(ItemList, "PitchRCS", "2", DataBuffer, BufferMax, FilePath)
         Switch_PitchMode.SwitchOn = Val(Microsoft.VisualBasic.Left(DataBuffer, CPos))
         Switch_PitchMode.ToggleName = "Pitch Mode"
         CPos = INI.GetPrivateProfileString(ItemList, "XPointer", "1", DataBuffer, BufferMax, FilePath)
@@ -463,14 +463,18 @@ Partial Module Init_Eagle3D
             FileClose(12)
         End If
 
+        'Get Mission Scenery Parameters
+        FilePath = MainPath + "\Missions\" + Mission + "\Mission_Scenery.ini"
+        ItemList = "Landscape"
+        CPos = INI.GetPrivateProfileString(ItemList, "Land Base Height", "0", DataBuffer, BufferMax, FilePath)
+        LandBaseHeight = Val(Microsoft.VisualBasic.Left(DataBuffer, CPos))
+
         ' Only an explicit start position is shifted by LandBaseHeight. The orbital branch never
         ' sets MissionStartY.
         If MissionStartX <> -9999 Then
             MissionStartY = MissionStartY + LandBaseHeight
         End If
 
-        'Get Mission Scenery Parameters
-        FilePath = MainPath + "\Missions\" + Mission + "\Mission_Scenery.ini"
         ItemList = "Moon Scale"
         CPos = INI.GetPrivateProfileString(ItemList, "Underlying Moon Scale", "98763.86", DataBuffer, BufferMax, FilePath)
         MoonCrustScale = Val(Microsoft.VisualBasic.Left(DataBuffer, CPos))
@@ -499,8 +503,6 @@ Partial Module Init_Eagle3D
 
         'MiscLandscape Parameters
         ItemList = "Landscape"
-        CPos = INI.GetPrivateProfileString(ItemList, "Land Base Height", "0", DataBuffer, BufferMax, FilePath)
-        LandBaseHeight = Val(Microsoft.VisualBasic.Left(DataBuffer, CPos))
         CPos = INI.GetPrivateProfileString(ItemList, "Site Mesh Scale", ".9998", DataBuffer, BufferMax, FilePath)
         M25Scale = Val(Microsoft.VisualBasic.Left(DataBuffer, CPos))
 
