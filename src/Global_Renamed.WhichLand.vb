@@ -43,19 +43,21 @@ Partial Module Global_Renamed
                 YL = lastY
             End If
 
+            ' A placed line starts at its own X; the others one text height from the left.
+            tleft = h
             If ScrnPrntBuf(lpIndex2).Y > 0 Then
                 tleft = ScrnPrntBuf(lpIndex2).X
             End If
             Screen2DImmediate.Action_Begin2D()
             If ScrnPrntBuf(lpIndex2).BackColor > -2 Then
-                Screen2DImmediate.Draw_FilledBox(h, YL, x * ScreenWidth + w, YL + h, ScrnPrntBuf(lpIndex2).BackColor)
+                Screen2DImmediate.Draw_FilledBox(tleft, YL, x * ScreenWidth + w, YL + h, ScrnPrntBuf(lpIndex2).BackColor)
             End If
             Screen2DImmediate.Action_End2D()
 
             Screen2DText.Action_BeginText()
-            Screen2DText.TextureFont_DrawText(ScrnPrntBuf(lpIndex).Stext1, h, YL, ScrnPrntBuf(lpIndex2).Color, XL)
-            Screen2DText.TextureFont_DrawText(ScrnPrntBuf(lpIndex).Stext2, maxWidth + h + h, YL, ScrnPrntBuf(lpIndex).Color, XL)
-            Screen2DText.TextureFont_DrawText(ScrnPrntBuf(lpIndex).Stext3, maxWidth + h + h + w + h / 2, YL, ScrnPrntBuf(lpIndex).Color, XL)
+            Screen2DText.TextureFont_DrawText(ScrnPrntBuf(lpIndex).Stext1, tleft, YL, ScrnPrntBuf(lpIndex2).Color, XL)
+            Screen2DText.TextureFont_DrawText(ScrnPrntBuf(lpIndex).Stext2, maxWidth + tleft + h, YL, ScrnPrntBuf(lpIndex).Color, XL)
+            Screen2DText.TextureFont_DrawText(ScrnPrntBuf(lpIndex).Stext3, maxWidth + tleft + h + w + h / 2, YL, ScrnPrntBuf(lpIndex).Color, XL)
             Screen2DText.Action_EndText()
         Next
 
@@ -226,11 +228,10 @@ Partial Module Global_Renamed
         If d = 0 Or fromBase.X < MinDist Or fromBase.X > MaxDist Or fromBase.Z < MinDist2 Or fromBase.Z > MaxDist2 Then d = -99999.0!
 
         WhichLand_from_Position = -1
-		If d > b Then WhichLand_from_Position = 2
-		' Later tests replace earlier ones. Tile 0 wins whenever A > b, whatever d is, and tile 2
-		' is returned only when d > b and A = b. If all three are equal the result stays -1.
-		If b > A Then WhichLand_from_Position = 1
-		If A > b Then WhichLand_from_Position = 0
+		If d > b And d > A Then WhichLand_from_Position = 2
+		' The highest tile wins. A tie, or no tile under the point, leaves -1.
+		If b > d And b > A Then WhichLand_from_Position = 1
+		If A > d And A > b Then WhichLand_from_Position = 0
 		
 	End Function
 	
