@@ -137,7 +137,7 @@ Partial Module DSKY
                         '----------------------------------------------
                         'Warning if too late to start the Ignition!!!!
                         '----------------------------------------------
-                        If TimeToIgnition.SecondsTotal < 5 Then
+                        If TimeToIgnition.SecondsTotal > -5 Then
                             DSKY_Prog_Activity = 80
                             DSKY_Key_Noun_Data = "63"
                             DSKY_Key_Verb_Data = "06"
