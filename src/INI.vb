@@ -104,6 +104,7 @@ Module INI
         'This is because the Group Item Data in Driver Dialog changed because of the
         'removed resolutions.  Those resolutions will no longer be saved during
         'shutdown, and the list will shrink causing a desync between saved res and the displayed versions
+        Found = -1
         For JoyIndex = 0 To DriverDialog.cboGroup(2).Items.Count - 1
             ' The match is on item data, not on list position. The saved value is a mode
             ' identifier and the list positions can shift. The first matching item wins.
