@@ -96,44 +96,45 @@ Module Joystick_DirectX
 
 
     ''' <summary>
-    ''' Joy2Check is 1-based, matching the JoyNum values of the bindings.
+    ''' Joy2Check is 1-based, matching the JoyNum values of the bindings. False when the device
+    ''' could not be read, Jstate then still holding an earlier read.
     ''' </summary>
-    Public Sub GetJoyData(ByVal Joy2Check As Integer)
+    Public Function GetJoyData(ByVal Joy2Check As Integer) As Boolean
 
         Dim s As Integer
         Dim state As Byte
 
-        If applicationDevice Is Nothing Then Exit Sub
+        If applicationDevice Is Nothing Then Exit Function
 
         ' The value read from JoyHandle is used as the index into applicationDevice.
         s = JoyHandle(Joy2Check - 1)
 
         ' Poll fails when the device is not acquired or has been lost. One acquire is tried; if
-        ' that also fails, Jstate keeps the previous frame's state.
+        ' that also fails, Jstate keeps the state last read, maybe from another device.
         Try
             applicationDevice(s).Poll()
         Catch e As NotAcquiredException
             Try
                 applicationDevice(s).Acquire()
             Catch ae As InputException
-                Exit Sub
+                Exit Function
             End Try
         Catch e As InputLostException
             Try
                 applicationDevice(s).Acquire()
             Catch ae As InputException
-                Exit Sub
+                Exit Function
             End Try
         End Try
 
-        ' Read errors are swallowed, leaving Jstate as it was, so stale input can be used for this
-        ' joystick.
+        ' Read errors are swallowed, leaving Jstate as it was.
         Try
             Jstate = applicationDevice(s).CurrentJoystickState
+            GetJoyData = True
         Catch err As InputException
         End Try
 
-    End Sub
+    End Function
     ''' <summary>
     ''' Runs every frame. Any exception ends processing of all remaining joysticks silently for that
     ''' frame.
@@ -151,7 +152,8 @@ Module Joystick_DirectX
             ' Each binding is applied only on the pass for its own joystick, so every control
             ' reads one device's state.
             For i = 1 To NumJoy
-                GetJoyData(i)
+                ' A device that could not be read keeps its bindings' values from its last read.
+                If Not GetJoyData(i) Then Continue For
 
                 If JoyPitch.JoyNum = i Then
                     Joy_Axis_Check(JoyPitch)
