@@ -175,4 +175,19 @@ Public Class DskyTests
             "V37E68E", Function() DSKY.DSKY_Key_Verb_Data = "37" AndAlso DSKY.DSKY_Key_Noun_Data = "00",
             "V77E", Function() Not MinimumImpulseMode))
     End Sub
+
+    ' P63's PRO for ignition is taken until 5 s past the ignition time; a later one is too late.
+    <Fact>
+    Public Sub P63_takes_the_PRO_for_ignition_until_5_seconds_past_its_time()
+        StartProgram()
+        For Each toGo In {2, -60}
+            P63Progress = 4 : DSKY.DSKY_Key_Verb_Data = "99" : DSKY.DSKY_Key_Noun_Data = "62" : DSKY.DSKY_PRO_Pushed = True
+            TimeToIgnition.SecondsTotal = toGo
+            Program_Message2_String = ""
+            DSKY.Evaluate_P63()
+            Assert.Equal(If(toGo > 0, 5, 4), P63Progress)
+        Next
+        P63Progress = 0
+        Assert.EndsWith("too late....", Program_Message2_String)
+    End Sub
 End Class

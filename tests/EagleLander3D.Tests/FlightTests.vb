@@ -188,4 +188,38 @@ Public Class FlightTests
         Assert.False(fuelCalled, "the 60 s fuel call played with 8 % of fuel")
         Assert.Equal(-2596, SndAlt(1).Volume)
     End Sub
+
+    ' The scenario's switch positions and the scenery's base height, as a flight's start reads them.
+    <Fact>
+    Public Sub The_flight_data_sets_each_RCS_mode_switch_and_raises_an_explicit_start_by_the_base_height()
+        Fly(Function() True)
+        Dim sit = MainPath & "/Missions/Apollo 11/P66 Landing Approach.sit", scenery = MainPath & "/Missions/Apollo 11/Mission_Scenery.ini"
+        Dim oldSit = File.ReadAllText(sit), oldScenery = File.ReadAllText(scenery)
+        Try
+            File.WriteAllText(sit, oldSit.Replace("PitchRCS=2", "PitchRCS=0").Replace("RollRCS=2", "RollRCS=1"))
+            File.WriteAllText(scenery, oldScenery & vbCrLf & "[Landscape]" & vbCrLf & "Land Base Height=100" & vbCrLf)
+            LandBaseHeight = 0
+            Init_Eagle3D.Get_Flight_Data()
+        Finally
+            File.WriteAllText(sit, oldSit) : File.WriteAllText(scenery, oldScenery)
+        End Try
+        Assert.Equal(0, Switch_PitchMode.SwitchOn)
+        Assert.Equal(1, Switch_RollMode.SwitchOn)
+        Assert.Equal(400 / FtPerPixel + 100, MissionStartY, 0.01)
+    End Sub
+
+    ' P64's low-gate height is taken from the highest tile under the point.
+    <Fact>
+    Public Sub The_tile_under_a_point_is_the_highest_one_there()
+        Fly(Function() True)
+        Dim sx = LandX(2) / LandInfo(2).Chunks, sz = LandZ(2) / LandInfo(2).Chunks, p As MTV3D65.TV_3DVECTOR
+        p.x = LandStartPositionX(2) + sx * CInt((LandStartPositionX(0) + 100 - LandStartPositionX(2)) / sx)
+        p.z = LandStartPositionZ(2) + sz * CInt((LandStartPositionZ(0) + 100 - LandStartPositionZ(2)) / sz)
+        WhichLand_from_Position(p)
+        Dim old = Land(2).GetHeight(p.x, p.z)
+        Land(2).SetHeight(p.x, p.z, System.Math.Max(Land(0).GetHeight(p.x, p.z), Land(1).GetHeight(p.x, p.z)) + 50, False, False)
+        Dim tile = WhichLand_from_Position(p)
+        Land(2).SetHeight(p.x, p.z, old, False, False)
+        Assert.Equal(2, tile)
+    End Sub
 End Class

@@ -135,6 +135,11 @@ Public Class SettingsTests
         dd.cboGroup(2).SelectedIndex = -1
         INI.Get_Ini()
         Assert.Equal(mode, dd.cboGroup(2).Text)
+        ' A saved mode the list no longer holds selects the first one.
+        WriteIni("[Graphic Settings]" & vbLf & "Video Mode=12345" & vbLf)
+        dd.cboGroup(2).SelectedIndex = -1
+        INI.Get_Ini()
+        Assert.Equal(0, dd.cboGroup(2).SelectedIndex)
     End Sub
 
     ' Eagle.ini holds the W-Buffer; Z-Buffer chosen in Advanced graphics is saved on OK.
